@@ -1,0 +1,10 @@
+using System;
+
+namespace Zenvito.Archiving.Storage {
+
+	[Serializable]
+	public enum SourceType {
+		Unknown		= 0,
+		Recorder	= 1,
+	}
+}
