@@ -8,6 +8,7 @@ namespace Examples
         private static readonly Dictionary<string, Func<string[], int>> Parts = new Dictionary<string, Func<string[], int>>
         {
             { "context", ClientContextExample.Run },
+            { "storage", StorageExample.Run },
         };
 
         private static int Main(string[] args)
