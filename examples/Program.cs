@@ -9,6 +9,7 @@ namespace Examples
         {
             { "context", ClientContextExample.Run },
             { "storage", StorageExample.Run },
+            { "persistence", PersistenceExample.Run },
         };
 
         private static int Main(string[] args)
