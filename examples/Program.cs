@@ -10,6 +10,8 @@ namespace Examples
             { "context", ClientContextExample.Run },
             { "storage", StorageExample.Run },
             { "persistence", PersistenceExample.Run },
+            { "rights", UserRightsExample.Run },
+            { "servers", ServersFileExample.Run },
         };
 
         private static int Main(string[] args)

@@ -9,7 +9,7 @@ Imports ADODB
 ''' password and server passed in, runs plain T-SQL text, and drops the connection object before
 ''' returning.
 ''' </summary>
-Module modMain
+Public Module modMain
     ''' <summary>
     ''' Grants read access on report functions and tables to the [Reports in Client] role. The role
     ''' is never created in this module, so it must already exist for the grants to succeed.

@@ -847,6 +847,21 @@ ExitFunctionError:
 
     End Function
 
+    ''' <summary>
+    ''' The check of the user-log routines (FLLogAddDeleteUser, FLLogFixNeeded, ReportUserSet), which
+    ''' always log in with the login, password and server handed to them: as ConnectionInfoValid,
+    ''' and the password must be set too unless the connection is trusted.
+    ''' </summary>
+    Public Function ConnectionInfoValidFLLog() As Boolean
+
+        If msPassword <> "" Or UseTrustedConnection Then
+            ConnectionInfoValidFLLog = ConnectionInfoValid()
+        Else
+            ConnectionInfoValidFLLog = False
+        End If
+
+    End Function
+
     Private Sub Class_Initialize_Renamed()
 
         msUserName = ""
