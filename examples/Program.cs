@@ -12,6 +12,7 @@ namespace Examples
             { "persistence", PersistenceExample.Run },
             { "rights", UserRightsExample.Run },
             { "servers", ServersFileExample.Run },
+            { "systems", SystemsExample.Run },
         };
 
         private static int Main(string[] args)

@@ -304,9 +304,9 @@ ErrorHandler:
                             strEmailAccount = .Fields("EmailAddress").Value
                             iSeverity = .Fields("Severity").Value
                             eFlags = .Fields("Flags").Value
-                            ' These defaults stand when the columns are null: HTML, 352x240 and
+                            ' These defaults stand when the columns are null: JPEG, 352x240 and
                             ' quality 50.
-                            iImageType = dsActiveAlertEmailAccount.dsAE_ImageType.dsAEIT_HTML
+                            iImageType = dsActiveAlertEmailAccount.dsAE_ImageType.dsAEImageTypeJPEG
                             iImageWidth = 352
                             iImageHeight = 240
                             iQuality = 50

@@ -128,7 +128,6 @@ Imports ADODB
         Dim sSQL As String
         Dim objDataRow As System.Data.DataRow
 
-        On Error GoTo PROC_ERR
         ' Set the collection object
         mCol = New Collection
 
@@ -137,8 +136,7 @@ Imports ADODB
                 sSQL = "spGetCompressionTypes"
                 objResultData = mobjMyConnection.GetDataSetFromSQL(sSQL, False)
                 ' Finally disposes the data set even when a row fails to convert, e.g. a null
-                ' CompressionTypeId raises in Convert.ToInt32. The error then goes to PROC_ERR and
-                ' is re-raised.
+                ' CompressionTypeId raises in Convert.ToInt32. The error then reaches the caller.
                 Try
                     ' If GetDataSetFromSQL returns Nothing, reading Tables raises and the error
                     ' reaches the caller.
@@ -170,7 +168,6 @@ PROC_EXIT:
 
 PROC_ERR:
         Err.Raise(Err.Number, Err.Source, Err.Description)
-        Resume PROC_EXIT
     End Sub
     Friend WriteOnly Property System_Renamed() As dsSystem
         Set(ByVal Value As dsSystem)

@@ -991,7 +991,6 @@ ErrorHandler:
             If objDBInfo.DatabaseVersionCheck("3.0.0.0") Then
                 sSQL = "sp_GetBoardInputData " & ComputerId
                 rsTemp = mobjMyConnection.GetDataSetFromSQL(sSQL, False)
-                Try
                     If rsTemp.Tables.Count > 0 Then
                         For Each objRow In rsTemp.Tables(0).Rows
                             BoardNumber = Convert.ToInt32(objRow("BoardNumber"))
@@ -1014,11 +1013,9 @@ ErrorHandler:
                             End If
                         Next
                     End If
-                Finally
                     If Not rsTemp Is Nothing Then
                         rsTemp.Dispose()
                     End If
-                End Try
 
             End If
         End If

@@ -3,7 +3,6 @@ Option Explicit On
 
 
 Imports ADODB
-Imports DSU
 
 <System.Runtime.InteropServices.ProgId("dsIPCameras_NET.dsIPCameras")> Public Class dsIPCameras
     Implements IEnumerable
@@ -1897,14 +1896,14 @@ Err_GetIPCameraData:
                             If datarow.Table.Columns.Contains("LicenseKey") Then
                                 sLicenseKey = datarow("LicenseKey").ToString
                             End If
-                            ' When the database gives no license key, Axis and Twist types share
-                            ' "Axis/MaxCameras", and Panasonic and IQEye types share
+                            ' When the database gives no license key, unknown and Axis types share
+                            ' "Axis/MaxCameras", and IPIX and IQEye types share
                             ' "IPIX/MaxCameras". Other types keep "".
                             If sLicenseKey = "" Then
                                 Select Case lId
-                                    Case CType(dsIPCameraType.enuIPLicenseTypes.IPLicenseAxis, dsIPCameraType.enuIPLicenseTypes), CType(dsIPCameraType.enuIPLicenseTypes.IPLicenseTwist, dsIPCameraType.enuIPLicenseTypes)
+                                    Case CType(dsIPCameraType.enuIPLicenseTypes.IPLicenseAxis, dsIPCameraType.enuIPLicenseTypes), CType(dsIPCameraType.enuIPLicenseTypes.IPLicenseUnknown, dsIPCameraType.enuIPLicenseTypes)
                                         sLicenseKey = "Axis/MaxCameras"
-                                    Case CType(dsIPCameraType.enuIPLicenseTypes.IPLicensedPanasonic, dsIPCameraType.enuIPLicenseTypes), CType(dsIPCameraType.enuIPLicenseTypes.IPLicenseIQEye, dsIPCameraType.enuIPLicenseTypes)
+                                    Case CType(dsIPCameraType.enuIPLicenseTypes.IPLicenseIPIX, dsIPCameraType.enuIPLicenseTypes), CType(dsIPCameraType.enuIPLicenseTypes.IPLicenseIQEye, dsIPCameraType.enuIPLicenseTypes)
                                         sLicenseKey = "IPIX/MaxCameras"
                                 End Select
                             End If

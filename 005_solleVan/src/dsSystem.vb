@@ -3059,8 +3059,6 @@ ClearAllEventsErr:
 		Dim bNewProcExists As Boolean
 		Dim COSDSettings As New dsCameraOSDSettings
 
-		On Error GoTo GetCameraOSDSettings_Err
-
 		If ConnectionInfoValid() Then
 
 			sSql = "if exists (select * from dbo.sysobjects where id = object_id(N'[dbo].[sp_GetCameraOSDSettings]') and OBJECTPROPERTY(id, N'IsProcedure') = 1)"
@@ -3146,7 +3144,6 @@ ErrCont:
 GetCameraOSDSettings_Err:
 		COSDSettings.DataSetFromDatabase = False
 		Err.Raise(Err.Number, Err.Source, Err.Description)
-		Resume ErrCont
 
 	End Function
 

@@ -235,7 +235,7 @@ Imports ZalnoLin
 
             lKey = Key & KEYPART2 & InputNumber
 
-            InputAvailableToUser = mobjMySystem.UserCameraAssignment.Item(lKey, mobjMySystem.UserID)
+            InputAvailableToUser = mobjMySystem.UserCameraAssignment(lKey, mobjMySystem.UserID)
 
         End Get
     End Property

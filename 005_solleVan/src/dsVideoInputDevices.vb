@@ -378,7 +378,7 @@ ErrorHandler:
 						Else
 							' A True Boolean is -1, so Abs turns it into 1. A "1" marks a disabled
 							' input.
-							strInputString = strInputString & Abs(objVID.InputDisabled(intCnt))
+							strInputString = strInputString & Math.Abs(CInt(objVID.InputDisabled(intCnt)))
 						End If
 					Next intCnt
 					.AddParamToCommand(cmdCamEnable, "InputString", DataTypeEnum.adChar, ParameterDirectionEnum.adParamInput, intMaxNumPosInputs, strInputString)
@@ -421,7 +421,7 @@ ErrorHandler:
 				.AddParamToCommand(cmdSaveVID, "FramesPerSecond", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 0, objVID.FramesPerSecond)
 				.AddParamToCommand(cmdSaveVID, "UsedForCapture", DataTypeEnum.adBoolean, ParameterDirectionEnum.adParamInput, 0, objVID.UsedForCapture)
 				' Abs(True) is 1, so the row is always flagged as changed.
-				.AddParamToCommand(cmdSaveVID, "ChangedFlag", DataTypeEnum.adBoolean, ParameterDirectionEnum.adParamInput, 0, Abs(True))
+				.AddParamToCommand(cmdSaveVID, "ChangedFlag", DataTypeEnum.adBoolean, ParameterDirectionEnum.adParamInput, 0, Math.Abs(CInt(True)))
 				.AddParamToCommand(cmdSaveVID, "OSDBackGround", DataTypeEnum.adSmallInt, ParameterDirectionEnum.adParamInput, 0, objVID.OSDBackGround)
 				.AddParamToCommand(cmdSaveVID, "DefaultOutputAlarmState", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 0, objVID.DefaultOutputAlarmState)
 				.AddParamToCommand(cmdSaveVID, "VideoInputDeviceId", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 0, objVID.VideoInputDeviceID)
@@ -634,7 +634,7 @@ ErrorHandler:
 				.AddParamToCommand(cmdSaveVID, "VideoType", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 0, objV.VideoType)
 				.AddParamToCommand(cmdSaveVID, "FramesPerSecond", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 0, objV.FramesPerSecond)
 				.AddParamToCommand(cmdSaveVID, "UsedForCapture", DataTypeEnum.adBoolean, ParameterDirectionEnum.adParamInput, 0, objV.UsedForCapture)
-				.AddParamToCommand(cmdSaveVID, "ChangedFlag", DataTypeEnum.adBoolean, ParameterDirectionEnum.adParamInput, 0, Abs(True))
+				.AddParamToCommand(cmdSaveVID, "ChangedFlag", DataTypeEnum.adBoolean, ParameterDirectionEnum.adParamInput, 0, Math.Abs(CInt(True)))
 				.AddParamToCommand(cmdSaveVID, "OSDBackGround", DataTypeEnum.adSmallInt, ParameterDirectionEnum.adParamInput, 0, objV.OSDBackGround)
 				.AddParamToCommand(cmdSaveVID, "DefaultOutputAlarmState", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 0, objV.DefaultOutputAlarmState)
 				.AddParamToCommand(cmdSaveVID, "ComputerId", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 0, objV.ComputerID)
