@@ -13,6 +13,7 @@ namespace Examples
             { "rights", UserRightsExample.Run },
             { "servers", ServersFileExample.Run },
             { "systems", SystemsExample.Run },
+            { "taskdialog", TaskDialogExample.Run },
         };
 
         private static int Main(string[] args)
