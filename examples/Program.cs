@@ -14,6 +14,7 @@ namespace Examples
             { "servers", ServersFileExample.Run },
             { "systems", SystemsExample.Run },
             { "taskdialog", TaskDialogExample.Run },
+            { "osd", OSDEditorExample.Run },
         };
 
         private static int Main(string[] args)

@@ -889,7 +889,7 @@ namespace Zenvito.Client.Sources.UI {
             this._cmbFont = new Zenvito.Client.Sources.UI.FontComboBox();
             this._txtFontSize = new System.Windows.Forms.MaskedTextBox();
             this.uxPageText = new System.Windows.Forms.TabPage();
-            this._colorPicker = new Zenvito.Client.Sources.UI.ColorPicker();
+            this._colorPicker = new Zenvito.Client.UI.Windows.ColorPicker();
             this._chkBackgroundColor = new Zenvito.Client.Sources.UI.ColorCheckBox();
             this._chkBackgroundVisible = new System.Windows.Forms.CheckBox();
             this._chkShadowColor = new Zenvito.Client.Sources.UI.ColorCheckBox();

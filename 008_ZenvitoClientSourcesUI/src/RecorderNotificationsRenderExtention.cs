@@ -61,7 +61,7 @@ namespace Zenvito.Client.Sources.UI
                 }
 
                 if (allMatch)
-                    results[0].RenderAction = Zenvito.Client.Sources.RenderAction.UpToDate;
+                    results[0].RenderAction = Zenvito.Client.Sources.UI.RenderAction.UpToDate;
 
             }
 

@@ -30,7 +30,7 @@ namespace Zenvito.Client.Sources.UI
 
             // The source value is taken as GMT and moved into whichever format is currently
             // selected, so a change of selection only shows up when the binding updates.
-            return ApplicationTimeFormat.ConvertTime(null, time, ClientTimeFormat.GMTTime, ApplicationTimeFormat.SelectedTimeFormat);
+            return ApplicationTimeFormat.ConvertTime((IStream)null, time, ClientTimeFormat.GMTTime, ApplicationTimeFormat.SelectedTimeFormat);
         }
 
         /// <summary>
@@ -51,7 +51,7 @@ namespace Zenvito.Client.Sources.UI
 
             // This mirrors Convert with source and target formats swapped, so edited display times
             // are stored back as GMT.
-            return ApplicationTimeFormat.ConvertTime(null, time, ApplicationTimeFormat.SelectedTimeFormat, ClientTimeFormat.GMTTime);
+            return ApplicationTimeFormat.ConvertTime((IStream)null, time, ApplicationTimeFormat.SelectedTimeFormat, ClientTimeFormat.GMTTime);
         }
     }
 }

@@ -9,7 +9,7 @@ namespace Zenvito.Client.Sources.UI
     /// <summary>
     /// Class for stream render extensions for iOmniscient control implementation
     /// </summary>
-    public class iOmniscientRenderExtension : Zenvito.Client.Sources.IRenderExtension
+    public class iOmniscientRenderExtension : Zenvito.Client.Sources.UI.IRenderExtension
     {
         /// <summary>
         /// Full type name handed to Type.GetType in CreateDestination, so it must match the

@@ -14,3 +14,23 @@ namespace Zenvito.Common.Utility.Context
 {
     internal static class NamespaceMarker { }
 }
+
+namespace Zenvito.Client.Sources.Data
+{
+    internal static class NamespaceMarker { }
+}
+
+namespace Zenvito.Client.Sources.Data.CommonChannelDataTransforms
+{
+    internal static class NamespaceMarker { }
+}
+
+namespace Zenvito.Client.Sources.Devices
+{
+    internal static class NamespaceMarker { }
+}
+
+namespace Zenvito.Common.Interfaces
+{
+    internal static class NamespaceMarker { }
+}

@@ -31,6 +31,8 @@ namespace Zenvito.Client.Sources
 
     public interface ITransactionalDataSource
     {
+        /// <summary>The server's offset from UTC at the given time.</summary>
+        System.TimeSpan GetHostBiasForTime(System.DateTime utcTime);
     }
 
     public interface IDVRSystem
@@ -38,6 +40,7 @@ namespace Zenvito.Client.Sources
         bool IsConnected { get; }
         string Password { get; }
         object DataSource { get; }
+        UserRights UserRights { get; }
     }
 
     public static class SystemFactory

@@ -1,0 +1,198 @@
+using System;
+using System.ComponentModel.Design;
+using System.Drawing;
+using System.Linq;
+using System.Windows.Forms;
+using Xunit;
+using Zenvito.Client.Sources;
+using Zenvito.Client.Sources.UI;
+
+namespace Suite.Tests
+{
+    public class ClientSourcesUITests
+    {
+        private sealed class Recorder : IRecorder
+        {
+            public bool IsConnected { get { return true; } }
+            public string IPAddress { get { return "127.0.0.1"; } }
+            public int Port { get { return 18772; } }
+            public TimeSpan RecorderLocalTimeBias { get { return TimeSpan.FromHours(-5); } }
+        }
+
+        private sealed class Camera : ICamera
+        {
+            public string Name { get { return "Lobby"; } }
+            public object Source { get { return null; } }
+            public StreamType Type { get { return StreamType.Video; } }
+            public double AspectRatio { get { return 4.0 / 3.0; } }
+            public IAudioChannel AssociatedAudioChannel { get { return null; } }
+            public IStreamRenderInfo Render(object destination) { return new StreamRenderInfo(this, destination); }
+        }
+
+        // A render destination whose mouse input a test can send.
+        private sealed class Target : Control
+        {
+            public Target() { SetStyle(ControlStyles.Selectable, true); }
+            public void Press(int x, int y) { OnMouseDown(new MouseEventArgs(MouseButtons.Left, 1, x, y, 0)); }
+            public void Drag(int x, int y) { OnMouseMove(new MouseEventArgs(MouseButtons.Left, 0, x, y, 0)); }
+            public void Release(int x, int y) { OnMouseUp(new MouseEventArgs(MouseButtons.Left, 1, x, y, 0)); }
+            public void Wheel(int x, int y, int delta) { OnMouseWheel(new MouseEventArgs(MouseButtons.None, 0, x, y, delta)); }
+        }
+
+        private static IStreamRenderInfo Render(Form form, Target target)
+        {
+            target.Size = new Size(160, 120);
+            form.Controls.Add(target);
+            form.Show();
+            return new Camera().Render(target);
+        }
+
+        [Fact]
+        public void TimeFormat_ConvertsWithTheRecordersBias()
+        {
+            int changes = 0;
+            EventHandler handler = (s, e) => changes++;
+            ApplicationTimeFormat.SelectedTimeFormatChanged += handler;
+            ApplicationTimeFormat.SelectedTimeFormatChanged += handler;
+            ApplicationTimeFormat.SelectedTimeFormat = ClientTimeFormat.GMTTime;
+            ApplicationTimeFormat.SelectedTimeFormat = ClientTimeFormat.GMTTime;
+            ApplicationTimeFormat.SelectedTimeFormatChanged -= handler;
+            ApplicationTimeFormat.SelectedTimeFormat = ClientTimeFormat.ClientLocalTime;
+            Assert.Equal(1, changes);
+
+            var recorder = new Recorder();
+            DateTime noon = DateTime.UtcNow.Date.AddHours(12);
+            DateTime server = ApplicationTimeFormat.ConvertTime(recorder, noon, ClientTimeFormat.GMTTime, ClientTimeFormat.ServerLocalTime);
+            Assert.Equal(noon.AddHours(-5).TimeOfDay, server.TimeOfDay);
+            Assert.Equal(noon, ApplicationTimeFormat.ConvertTime(recorder, server, ClientTimeFormat.ServerLocalTime, ClientTimeFormat.GMTTime));
+            Assert.Equal(noon.ToLocalTime(), ApplicationTimeFormat.ConvertTime(recorder, noon, ClientTimeFormat.GMTTime, ClientTimeFormat.ClientLocalTime));
+
+        }
+
+        [Fact]
+        public void MotionMask_PaintsAndHandsTheMaskToTheOverlay()
+        {
+            using (var form = new Form())
+            {
+                var target = new Target();
+                var info = Render(form, target);
+                var control = new MotionMaskControl { RenderInfo = info, Enabled = true };
+                int changes = 0;
+                control.MaskChanged += (s, e) => changes++;
+                Assert.True(control.Visible);
+
+                target.Press(1, 1);
+                target.Release(1, 1);
+                Assert.True(info.VideoOverlay.GetMotionMask()[0]);
+                Assert.StartsWith("10", control.MaskString);
+
+                control.InvertMask();
+                Assert.False(info.VideoOverlay.GetMotionMask()[0]);
+                Assert.True(info.VideoOverlay.GetMotionMask()[1]);
+
+                control.ClearMask();
+                control.MaskString = "0011";
+                int columns, rows;
+                byte[] mask;
+                Assert.True(control.GetMotionMask(out columns, out rows, out mask));
+                Assert.Equal(16 * 12, columns * rows);
+                Assert.Equal(new byte[] { 0, 0, 1, 1, 0 }, mask.Take(5));
+                Assert.Equal(4, changes);
+            }
+        }
+
+        [Fact]
+        public void DigitalZoom_ZoomsWithTheWheelAndPansByDragging()
+        {
+            using (var form = new Form())
+            {
+                var target = new Target();
+                var info = Render(form, target);
+                using (var zoom = new DigitalZoomControl(info))
+                {
+                    target.Focus();
+                    int x, y, z;
+                    target.Wheel(40, 30, 240);
+                    info.VideoOverlay.GetVisibleRegion(out x, out y, out z);
+                    Assert.Equal(new[] { 25, 25, 140 }, new[] { x, y, z });
+
+                    target.Press(80, 60);
+                    target.Drag(96, 60);
+                    info.VideoOverlay.GetVisibleRegion(out x, out y, out z);
+                    Assert.Equal(new[] { 15, 25, 140 }, new[] { x, y, z });
+
+                    target.Wheel(40, 30, -480);
+                    info.VideoOverlay.GetVisibleRegion(out x, out y, out z);
+                    Assert.Equal(new[] { 50, 50, 100 }, new[] { x, y, z });
+                }
+            }
+        }
+
+        [Fact]
+        public void OSDEditor_CopiesItsSettingsToTheOverlay()
+        {
+            var overlay = new VideoOverlay();
+            var settings = new VideoOSDSettings();
+            settings.SetOverlayPosition(VideoOverlayItems.Time, new Point(10, 20), 4);
+            settings.SetOverlayColor(VideoOverlayItems.Time, VideoOverlayLayer.Shadow, true, Color.Blue);
+            using (var editor = new OSDEditor())
+            {
+                int changes = 0;
+                editor.SettingsChangedEvent += () => changes++;
+                editor.VideoOverlay = overlay;
+                editor.OSDSettings = settings;
+                editor.EditableItems = VideoOverlayItems.Time | VideoOverlayItems.Date;
+
+                var copied = overlay.GetOSDSettings()[VideoOverlayItems.Time];
+                Assert.Equal(new Point(10, 20), copied.Position);
+                Assert.Equal(4, copied.PositionFormat);
+                Assert.True(copied.Visible[(int)VideoOverlayLayer.Shadow]);
+                Assert.Equal(Color.Blue, copied.Colors[(int)VideoOverlayLayer.Shadow]);
+                Assert.Equal(2, changes);
+                var picker = (VideoOverlayItemsPicker)editor.Controls.Find("_chkEnabledItems", true).Single();
+                Assert.Equal(new[] { "Date", "Time" }, picker.Items.Cast<ListViewItem>().Select(i => i.Text).OrderBy(t => t));
+            }
+        }
+
+        [Fact]
+        public void ColorCheckBox_KeepsItsColour()
+        {
+            var box = new ColorCheckBox();
+            Assert.Equal(Color.FromArgb(100, Color.Red), box.Value);
+            box.Value = Color.Green;
+            box.CheckAlign = ContentAlignment.MiddleRight;
+            Assert.Equal(Color.Green, box.Value);
+            Assert.Equal(ContentAlignment.MiddleRight, box.CheckAlign);
+        }
+
+        [Fact]
+        public void SelectableLabel_IsSelectedThroughItsContainerAndStaysInside()
+        {
+            using (var container = new ServicableContainer())
+            using (var parent = new Panel { Size = new Size(400, 300) })
+            {
+                var probe = new System.ComponentModel.Component();
+                container.Add(probe);
+                var services = (IServiceContainer)probe.Site.GetService(typeof(IServiceContainer));
+                var selection = new SelectionService();
+                services.AddService(typeof(ISelectionService), selection);
+                var label = new SelectableLabel(container) { Text = "Camera name", Size = new Size(60, 20) };
+                var other = new SelectableLabel(container) { Text = "Time" };
+                parent.Controls.Add(label);
+                int selectedChanges = 0;
+                label.IsSelectedChanged += (s, e) => selectedChanges++;
+
+                selection.SetSelectedComponents(new object[] { label, other });
+                Assert.True(label.IsSelected && label.IsPrimarySelection);
+                selection.SetSelectedComponents(new object[] { other });
+                Assert.False(label.IsSelected);
+                Assert.Equal(2, selectedChanges);
+
+                label.Location = new Point(-50, 1000);
+                Assert.True(label.Left >= -label.Padding.Left && label.Top < 300);
+                Assert.Equal(new Point(0 - label.Padding.Left, 300 - label.DisplayRectangle.Height - label.Padding.Bottom),
+                    label.GetLocationClip(new Point(-5, 900), parent.DisplayRectangle));
+            }
+        }
+    }
+}
