@@ -15,6 +15,7 @@ namespace Examples
             { "systems", SystemsExample.Run },
             { "taskdialog", TaskDialogExample.Run },
             { "osd", OSDEditorExample.Run },
+            { "plugin", PluginExample.Run },
         };
 
         private static int Main(string[] args)

@@ -15,6 +15,7 @@ namespace Zenvito.Client.Sources
         object RenderDestination { get; }
         IEnumerable<KeyValuePair<string, object>> RenderParameters { get; }
         IVideoOverlay VideoOverlay { get; }
+        IPTZControl PTZControl { get; }
         event EventHandler VideoSizeChanged;
         void Unrender();
     }
@@ -41,6 +42,7 @@ namespace Zenvito.Client.Sources
         public object RenderDestination { get; }
         public IEnumerable<KeyValuePair<string, object>> RenderParameters { get; }
         public IVideoOverlay VideoOverlay { get; }
+        public IPTZControl PTZControl { get { return (Stream as ICamera)?.PTZControl; } }
         public bool IsRendered { get; private set; }
 
         public event EventHandler VideoSizeChanged { add { } remove { } }
@@ -217,8 +219,21 @@ namespace Zenvito.Client.Sources
         }
     }
 
+    public enum TransportReturnCodes
+    {
+        Success,
+        Failure,
+    }
+
     public interface ITransport
     {
+        double Rate { get; }
+        TimeSpan CurrentPosition { get; set; }
+        TransportReturnCodes Play();
+        TransportReturnCodes Play(double rate);
+        TransportReturnCodes Pause();
+        TransportReturnCodes PlayFastForward();
+        TransportReturnCodes PlayFastReverse();
     }
 
     public delegate void PlaybackCompleteEventHandler(object sender, EventArgs e);
@@ -236,13 +251,103 @@ namespace Zenvito.Client.Sources
         void SetCurrentPositionFinal(TimeSpan position);
     }
 
-    /// <summary>A search of recorded video, played as a seekable source.</summary>
-    public abstract class Search
+    /// <summary>
+    /// A search of recorded video over a time range, and the transport that plays what it found.
+    /// The stand-in recorders record without gaps, so every input stream is found for a range that
+    /// is not empty. There is no renderer: playing moves no position, and an export makes no file.
+    /// </summary>
+    public class Search : ITransport, IDisposable
     {
-        public abstract bool IsRunning { get; }
-        public abstract bool IsExporting { get; }
-        public abstract void Pause();
-        public abstract void Resume();
+        private const double MaxRate = 64;
+
+        public DateTime TimeStart { get; set; }
+        public DateTime TimeEnd { get; set; }
+        public StreamCollection InputStreams { get; } = new StreamCollection();
+        public StreamCollection OutputStreams { get; } = new StreamCollection();
+        public ExportVideoFormat ExportFileVideoFormat { get; set; }
+        public int ExportQuality { get; set; }
+        public Size ExportResolution { get; set; }
+        public string ExportFileName { get; set; }
+        public double Rate { get; private set; } = 1;
+        public TimeSpan CurrentPosition { get; set; }
+        public bool IsRunning { get; private set; }
+        public bool IsExporting { get { return false; } }
+
+        public event System.ComponentModel.AsyncCompletedEventHandler SearchCompleted;
+
+        public void PerformSearch()
+        {
+            OutputStreams.Clear();
+            if (TimeEnd > TimeStart)
+                OutputStreams.AddRange(InputStreams.Where(stream => stream != null));
+        }
+
+        /// <summary>Searches on another thread; SearchCompleted is raised on the caller's context.</summary>
+        public void PerformSearchAsync()
+        {
+            var operation = System.ComponentModel.AsyncOperationManager.CreateOperation(null);
+            System.Threading.Tasks.Task.Run(() =>
+            {
+                Exception error = null;
+                try
+                {
+                    PerformSearch();
+                }
+                catch (Exception ex)
+                {
+                    error = ex;
+                }
+                operation.PostOperationCompleted(state => SearchCompleted?.Invoke(this, new System.ComponentModel.AsyncCompletedEventArgs(error, false, null)), null);
+            });
+        }
+
+        public TransportReturnCodes Export(IStream stream)
+        {
+            return OutputStreams.Contains(stream) && !string.IsNullOrEmpty(ExportFileName) ? TransportReturnCodes.Success : TransportReturnCodes.Failure;
+        }
+
+        public TransportReturnCodes Play()
+        {
+            return Play(1);
+        }
+
+        public TransportReturnCodes Play(double rate)
+        {
+            if (OutputStreams.Count == 0)
+                return TransportReturnCodes.Failure;
+            Rate = rate;
+            IsRunning = true;
+            return TransportReturnCodes.Success;
+        }
+
+        public TransportReturnCodes Pause()
+        {
+            if (OutputStreams.Count == 0)
+                return TransportReturnCodes.Failure;
+            IsRunning = false;
+            return TransportReturnCodes.Success;
+        }
+
+        public void Resume()
+        {
+            Play(Rate);
+        }
+
+        /// <summary>Doubles a forward rate, up to 64 times; from pause or reverse it starts at 2.</summary>
+        public TransportReturnCodes PlayFastForward()
+        {
+            return Play(IsRunning && Rate > 0 ? Math.Min(Rate * 2, MaxRate) : 2);
+        }
+
+        public TransportReturnCodes PlayFastReverse()
+        {
+            return Play(IsRunning && Rate < 0 ? Math.Max(Rate * 2, -MaxRate) : -2);
+        }
+
+        public void Dispose()
+        {
+            IsRunning = false;
+        }
     }
 
     /// <summary>Pauses a running search and resumes it when disposed.</summary>
@@ -286,7 +391,33 @@ namespace Zenvito.Client.Sources
         bool IsConnected { get; }
         string IPAddress { get; }
         int Port { get; }
+        string Username { get; }
         TimeSpan RecorderLocalTimeBias { get; }
+        List<ICamera> Cameras { get; }
+        void Close();
+    }
+
+    /// <summary>A recorder kept in memory: its cameras are the ones added to its list.</summary>
+    public class DVRRecorder : IRecorder
+    {
+        public DVRRecorder(string ipAddress, int port, string userName)
+        {
+            IPAddress = ipAddress;
+            Port = port;
+            Username = userName;
+        }
+
+        public bool IsConnected { get; internal set; }
+        public string IPAddress { get; }
+        public int Port { get; }
+        public string Username { get; }
+        public TimeSpan RecorderLocalTimeBias { get; set; }
+        public List<ICamera> Cameras { get; } = new List<ICamera>();
+
+        public void Close()
+        {
+            IsConnected = false;
+        }
     }
 
     /// <summary>The sources (recorders, servers) the client is connected to; none are here.</summary>
@@ -343,6 +474,11 @@ namespace Zenvito.Client.Sources.Util
         private readonly string _description;
         private readonly bool _enabled;
         private readonly Stopwatch _watch = Stopwatch.StartNew();
+
+        public ActionTimer(string description)
+            : this(description, true)
+        {
+        }
 
         public ActionTimer(string description, bool enabled)
         {

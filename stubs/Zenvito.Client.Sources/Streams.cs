@@ -31,8 +31,90 @@ namespace Zenvito.Client.Sources
 
     public interface ICamera : IStream
     {
+        int Number { get; }
         double AspectRatio { get; }
         IAudioChannel AssociatedAudioChannel { get; }
+        IPTZControl PTZControl { get; }
+    }
+
+    /// <summary>A camera of a stand-in recorder; it renders nothing.</summary>
+    public class RecorderCamera : ICamera
+    {
+        public RecorderCamera(int number, string name, IPTZControl ptzControl = null)
+        {
+            Number = number;
+            Name = name;
+            PTZControl = ptzControl;
+        }
+
+        public int Number { get; }
+        public string Name { get; }
+        public object Source { get; set; }
+        public StreamType Type { get { return StreamType.Video; } }
+        public double AspectRatio { get { return 4.0 / 3.0; } }
+        public IAudioChannel AssociatedAudioChannel { get { return null; } }
+        public IPTZControl PTZControl { get; }
+
+        public IStreamRenderInfo Render(object destination)
+        {
+            return new StreamRenderInfo(this, destination);
+        }
+    }
+
+    /// <summary>Pan, tilt and zoom of a camera; each call answers 0 when the command is taken.</summary>
+    public interface IPTZControl
+    {
+        int MoveStop();
+        int MoveUp(int speed);
+        int MoveDown(int speed);
+        int MoveLeft(int speed);
+        int MoveRight(int speed);
+        int MoveUpLeft(int panSpeed, int tiltSpeed);
+        int MoveUpRight(int panSpeed, int tiltSpeed);
+        int MoveDownLeft(int panSpeed, int tiltSpeed);
+        int MoveDownRight(int panSpeed, int tiltSpeed);
+        int ZoomIn();
+        int ZoomOut();
+        int ZoomInStop();
+        int ZoomOutStop();
+    }
+
+    /// <summary>
+    /// A PTZ head with no device behind it: it keeps the motion it was last told, pan and tilt as
+    /// signed speeds (right and up positive) and zoom as 1 in, -1 out, 0 still.
+    /// </summary>
+    public class PTZControl : IPTZControl
+    {
+        public int Pan { get; private set; }
+        public int Tilt { get; private set; }
+        public int Zoom { get; private set; }
+
+        private int Move(int pan, int tilt)
+        {
+            Pan = pan;
+            Tilt = tilt;
+            return 0;
+        }
+
+        private int SetZoom(int zoom)
+        {
+            Zoom = zoom;
+            return 0;
+        }
+
+        public int MoveStop() { return Move(0, 0); }
+        public int MoveUp(int speed) { return Move(0, speed); }
+        public int MoveDown(int speed) { return Move(0, -speed); }
+        public int MoveLeft(int speed) { return Move(-speed, 0); }
+        public int MoveRight(int speed) { return Move(speed, 0); }
+        public int MoveUpLeft(int panSpeed, int tiltSpeed) { return Move(-panSpeed, tiltSpeed); }
+        public int MoveUpRight(int panSpeed, int tiltSpeed) { return Move(panSpeed, tiltSpeed); }
+        public int MoveDownLeft(int panSpeed, int tiltSpeed) { return Move(-panSpeed, -tiltSpeed); }
+        public int MoveDownRight(int panSpeed, int tiltSpeed) { return Move(panSpeed, -tiltSpeed); }
+        public int ZoomIn() { return SetZoom(1); }
+        public int ZoomOut() { return SetZoom(-1); }
+        public int ZoomInStop() { return Zoom == 1 ? SetZoom(0) : -1; }
+        public int ZoomOutStop() { return Zoom == -1 ? SetZoom(0) : -1; }
     }
 
     public interface ISeekableCamera : ICamera
@@ -165,6 +247,11 @@ namespace Zenvito.Client.Sources
         public event RenderCompleteEventHandler RenderComplete;
 
         public List<ICamera> Cameras { get { return this.OfType<ICamera>().ToList(); } }
+
+        public ICamera FindByNumber(int number)
+        {
+            return Cameras.FirstOrDefault(camera => camera.Number == number);
+        }
         public List<IAudioChannel> AudioChannels { get { return this.OfType<IAudioChannel>().ToList(); } }
         public List<IDataChannel> DataChannels { get { return this.OfType<IDataChannel>().ToList(); } }
 

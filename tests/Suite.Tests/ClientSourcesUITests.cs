@@ -11,24 +11,6 @@ namespace Suite.Tests
 {
     public class ClientSourcesUITests
     {
-        private sealed class Recorder : IRecorder
-        {
-            public bool IsConnected { get { return true; } }
-            public string IPAddress { get { return "127.0.0.1"; } }
-            public int Port { get { return 18772; } }
-            public TimeSpan RecorderLocalTimeBias { get { return TimeSpan.FromHours(-5); } }
-        }
-
-        private sealed class Camera : ICamera
-        {
-            public string Name { get { return "Lobby"; } }
-            public object Source { get { return null; } }
-            public StreamType Type { get { return StreamType.Video; } }
-            public double AspectRatio { get { return 4.0 / 3.0; } }
-            public IAudioChannel AssociatedAudioChannel { get { return null; } }
-            public IStreamRenderInfo Render(object destination) { return new StreamRenderInfo(this, destination); }
-        }
-
         // A render destination whose mouse input a test can send.
         private sealed class Target : Control
         {
@@ -44,7 +26,7 @@ namespace Suite.Tests
             target.Size = new Size(160, 120);
             form.Controls.Add(target);
             form.Show();
-            return new Camera().Render(target);
+            return new RecorderCamera(1, "Lobby").Render(target);
         }
 
         [Fact]
@@ -60,7 +42,10 @@ namespace Suite.Tests
             ApplicationTimeFormat.SelectedTimeFormat = ClientTimeFormat.ClientLocalTime;
             Assert.Equal(1, changes);
 
-            var recorder = new Recorder();
+            var system = SystemFactory.FindOrCreateSystem<IDVRSystem>("127.0.0.1", 18772, "admin", "secret");
+            system.Open();
+            var recorder = (DVRRecorder)system.Recorders.FindByIPAddress("127.0.0.1");
+            recorder.RecorderLocalTimeBias = TimeSpan.FromHours(-5);
             DateTime noon = DateTime.UtcNow.Date.AddHours(12);
             DateTime server = ApplicationTimeFormat.ConvertTime(recorder, noon, ClientTimeFormat.GMTTime, ClientTimeFormat.ServerLocalTime);
             Assert.Equal(noon.AddHours(-5).TimeOfDay, server.TimeOfDay);
@@ -124,6 +109,28 @@ namespace Suite.Tests
                     target.Wheel(40, 30, -480);
                     info.VideoOverlay.GetVisibleRegion(out x, out y, out z);
                     Assert.Equal(new[] { 50, 50, 100 }, new[] { x, y, z });
+                }
+            }
+        }
+
+        [Fact]
+        public void PTZUIControl_MovesTowardsThePressedPointUntilReleased()
+        {
+            using (var form = new Form())
+            {
+                var target = new Target { Size = new Size(160, 120) };
+                form.Controls.Add(target);
+                form.Show();
+                var ptz = new PTZControl();
+                using (new PTZUIControl(new RecorderCamera(3, "Gate", ptz).Render(target)))
+                {
+                    target.Press(0, 120);
+                    Assert.Equal(new[] { -100, -100 }, new[] { ptz.Pan, ptz.Tilt });
+                    target.Release(0, 120);
+                    target.Press(80, 6);
+                    Assert.Equal(new[] { 0, 90 }, new[] { ptz.Pan, ptz.Tilt });
+                    target.Release(80, 6);
+                    Assert.Equal(new[] { 0, 0 }, new[] { ptz.Pan, ptz.Tilt });
                 }
             }
         }

@@ -5,6 +5,7 @@ using System.Windows.Forms;
 using CPPCli;
 using MetroFramework.Forms;
 using Newtonsoft.Json;
+using Feenics.Keep.Windows.Contracts.VideoPlayer;
 using Dranetia.Keep.VideoIntegration.VideoXpert;
 
 namespace Dranetia.Keep.VideoIntegration.Common

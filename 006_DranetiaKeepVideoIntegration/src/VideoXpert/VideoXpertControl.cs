@@ -949,7 +949,7 @@ namespace Dranetia.Keep.VideoIntegration.VideoXpert
             {
                 switch (type)
                 {
-                    case PanTiltType.LeftUp:
+                    case PanTiltType.UpLeft:
                         // Sign convention: negative pan moves left and positive tilt moves up.
                         // Zero on one axis keeps that axis still.
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(-_ptzSpeed, _ptzSpeed, SDK.PtzController.ZoomDirections.Unknown);
@@ -957,16 +957,16 @@ namespace Dranetia.Keep.VideoIntegration.VideoXpert
                     case PanTiltType.Left:
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(-_ptzSpeed, _defaultPtzSpeed, SDK.PtzController.ZoomDirections.Unknown);
                         break;
-                    case PanTiltType.LeftDown:
+                    case PanTiltType.DownLeft:
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(-_ptzSpeed, -_ptzSpeed, SDK.PtzController.ZoomDirections.Unknown);
                         break;
-                    case PanTiltType.RightUp:
+                    case PanTiltType.UpRight:
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(_ptzSpeed, _ptzSpeed, SDK.PtzController.ZoomDirections.Unknown);
                         break;
                     case PanTiltType.Right:
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(_ptzSpeed, _defaultPtzSpeed, SDK.PtzController.ZoomDirections.Unknown);
                         break;
-                    case PanTiltType.RightDown:
+                    case PanTiltType.DownRight:
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(_ptzSpeed, -_ptzSpeed, SDK.PtzController.ZoomDirections.Unknown);
                         break;
                     case PanTiltType.Down:
@@ -1193,15 +1193,15 @@ namespace Dranetia.Keep.VideoIntegration.VideoXpert
                 AppLogger.Info("Valid PTZ controller. Zoom type : " + zoom);
                 switch (zoom)
                 {
-                    case ZoomType.ZoomIn:
+                    case ZoomType.In:
                         // Pan and tilt are zero, so only the zoom direction changes.
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(0, 0, SDK.PtzController.ZoomDirections.ZoomIn);
                         break;
-                    case ZoomType.ZoomOut:
+                    case ZoomType.Out:
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(0, 0, SDK.PtzController.ZoomDirections.ZoomOut);
                         break;
-                    case ZoomType.ZoomStop:
-                        // ZoomType.ZoomStop maps to the SDK direction None.
+                    case ZoomType.Stop:
+                        // ZoomType.Stop maps to the SDK direction None.
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(0, 0, SDK.PtzController.ZoomDirections.None);
                         break;
                     default:
