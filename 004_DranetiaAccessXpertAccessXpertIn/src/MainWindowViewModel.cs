@@ -5,6 +5,7 @@ using Dranetia.AccessXpert.AccessXpertInstaller.BootstrapperUI.ViewModels;
 using Dranetia.AccessXpert.AccessXpertInstaller.BootstrapperUI.Views;
 using System;
 using System.IO;
+using ErrorEventArgs = Microsoft.Tools.WindowsInstallerXml.Bootstrapper.ErrorEventArgs;
 using System.Reflection;
 using System.Windows;
 using System.Windows.Threading;

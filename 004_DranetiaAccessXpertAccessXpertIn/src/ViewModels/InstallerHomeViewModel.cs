@@ -5,6 +5,7 @@ using Dranetia.AccessXpert.AccessXpertInstaller.BootstrapperUI.Views;
 using System;
 using System.Diagnostics;
 using System.IO;
+using ErrorEventArgs = Microsoft.Tools.WindowsInstallerXml.Bootstrapper.ErrorEventArgs;
 using System.Linq;
 using System.Reflection;
 using System.Windows.Input;
