@@ -16,6 +16,7 @@ namespace Examples
             { "taskdialog", TaskDialogExample.Run },
             { "osd", OSDEditorExample.Run },
             { "plugin", PluginExample.Run },
+            { "equation", EquationExample.Run },
         };
 
         private static int Main(string[] args)

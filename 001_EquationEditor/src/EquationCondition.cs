@@ -43,7 +43,7 @@ namespace EquationEditor
             Operator = condition.Operator as LogicalOperator;
             // Operands are matched by kind, not position, so a property and a value in either
             // order give the same result; a second operand of the same kind overwrites the first.
-            foreach (Condition c in condition.Operands)
+            foreach (var c in condition.Operands)
             {
                 if (c is PropertyCondition)
                 {

@@ -34,3 +34,28 @@ namespace Zenvito.Common.Interfaces
 {
     internal static class NamespaceMarker { }
 }
+
+namespace Zenvito.Common.Extensions
+{
+    internal static class NamespaceMarker { }
+}
+
+namespace Zenvito.TD.ServiceReferences
+{
+    internal static class NamespaceMarker { }
+}
+
+namespace TD
+{
+    /// <summary>
+    /// Which properties the search setup lists: a property's display priority is 1 or more when it
+    /// is listed by default, 0 or less when it is kept out of the setup.
+    /// </summary>
+    public static class DisplayPriorityHelper
+    {
+        public static bool GetIsVisibleInSearchSetupByDefault(int priority)
+        {
+            return priority > 0;
+        }
+    }
+}
