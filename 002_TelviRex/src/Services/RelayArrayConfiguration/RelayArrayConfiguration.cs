@@ -5,7 +5,7 @@ namespace TelviRex.Services.RelayArrayConfiguration {
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
     [System.Web.Services.WebServiceBindingAttribute(Name="RelayArrayConfiguration", Namespace="urn:schemas-dranetia-com:service:RelayArrayConfiguration:1")]
-    public class RelayArrayConfiguration : TelviRex.Services.RelayArrayConfiguration.RenvetecProxyBase {
+    public class RelayArrayConfiguration : RenvetecProxyBase {
         
         private System.Threading.SendOrPostCallback GetArraySizeOperationCompleted;
         
