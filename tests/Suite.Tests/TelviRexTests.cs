@@ -1,0 +1,82 @@
+using System;
+using System.IO;
+using System.Text;
+using System.Xml;
+using TelviRex;
+using TelviRex.Services.StreamConfiguration;
+using TelviRex.Services.VideoOutput;
+using TelviRex.Stream;
+using Xunit;
+
+namespace Suite.Tests
+{
+    public class TelviRexTests
+    {
+        [Fact]
+        public void TelviRexTime_ParsesFormatsAndOrdersDeviceTimes()
+        {
+            var start = new TelviRexTime("2026-12-15T10:00:00.250");
+            var end = new TelviRexTime(new DateTime(2026, 12, 15, 10, 5, 0, DateTimeKind.Utc));
+            Assert.Equal("2026-12-15T10:00:00.250", start.ToString());
+            Assert.True(start < end && end >= start && start != end);
+            Assert.Equal(TimeSpan.FromSeconds(299.75), end - start);
+            Assert.Equal(end, new TelviRexTime(end.Time.ToFileTimeUtc()));
+            Assert.Throws<FormatException>(() => new TelviRexTime("2026-12-15 10:00"));
+        }
+
+        [Fact]
+        public void StreamParameters_KeepTheSessionTimesAndTellWhatTheyContain()
+        {
+            var parameters = new StreamParameters { streamSession = new StreamSession { startTime = "2026-12-15T10:00:00.000", endTime = "2026-12-15T10:10:00.000", displayName = "Lobby" } };
+            var recorded = TelviRexStreamParameters.Convert(new[] { parameters })[0];
+            Assert.Equal(TimeSpan.FromMinutes(10), recorded.Duration);
+            Assert.True(recorded.Contains(new TelviRexTime("2026-12-15T10:10:00.000")));
+            Assert.False(recorded.Contains(new TelviRexTime(new DateTime(2026, 12, 15, 10, 10, 1)).ToFileTimeUtc()));
+
+            recorded.UpdateTimes("2026-12-15T11:00:00.000", "2026-12-15T11:01:00.000");
+            Assert.Equal("2026-12-15T11:00:00.000", parameters.StartTime);
+            Assert.Equal(TimeSpan.FromMinutes(1), recorded.Duration);
+            Assert.Null(TelviRexStreamParameters.Convert(null));
+
+            parameters.InitStreamSession("127.0.0.1", 5004, true);
+            Assert.Equal("rtp://127.0.0.1:5004", parameters.streamSession.transportURL);
+            Assert.Equal("Lobby", parameters.StreamName);
+        }
+
+        [Fact]
+        public void QueryResult_FindsSettingsAndOptionsByName()
+        {
+            var result = new QueryResult
+            {
+                setting = new[] { new Setting("encoding", "H264"), new Setting("framerate", 15m), new Setting("resolution", new Resolution(640, 480)), new Setting("bitrate", 2000000), new Setting("gop", 30), new Setting("dscp", 0) },
+                settingOptions = new[] { new SettingOptions { name = "encoding", Item = new StringEnumeration { value = new[] { "JPEG", "H264" } } } },
+            };
+            Assert.Equal(15m, result.FindSetting("framerate"));
+            Assert.Null(result.FindSetting("quality"));
+            Assert.Equal(new[] { "JPEG", "H264" }, ((StringEnumeration)result.FindSettingOption("encoding")).value);
+            Assert.Null(result.FindSettingOption("resolution"));
+            Assert.StartsWith("H264; ", result.ToString());
+            Assert.EndsWith("15 fps; 2000000 bps; gop = 30; dscp = 0", result.ToString());
+        }
+
+        [Theory]
+        [InlineData(typeof(RenvetecSoapXmlWriter))]
+        [InlineData(typeof(XmlWriterNoDefaultNs))]
+        public void SoapWriters_PrefixServiceElementsAndStripHeaderNamespaces(Type writerType)
+        {
+            var stream = new MemoryStream();
+            using (var writer = (XmlWriter)Activator.CreateInstance(writerType, new StreamWriter(stream, new UTF8Encoding(false))))
+            {
+                writer.WriteStartElement("s", "Envelope", "http://schemas.xmlsoap.org/soap/envelope/");
+                writer.WriteStartElement("x", "GetPage", "urn:schemas-dranetia-com:service:DeviceRegistry:1");
+                writer.WriteElementString("evHeader", "urn:schemas-dranetia-com:service:DeviceRegistry:1", "h");
+                writer.WriteEndElement();
+                writer.WriteEndElement();
+            }
+            string xml = Encoding.UTF8.GetString(stream.ToArray());
+            Assert.Contains("<u:GetPage xmlns:u=\"urn:schemas-dranetia-com:service:DeviceRegistry:1\">", xml);
+            Assert.Contains("<evHeader>h</evHeader>", xml);
+            Assert.StartsWith("<s:Envelope", xml);
+        }
+    }
+}
