@@ -3,7 +3,9 @@ using System.IO;
 using System.Text;
 using System.Xml;
 using TelviRex;
+using TelviRex.Services.DiagnosticReporting;
 using TelviRex.Services.StreamConfiguration;
+using TelviRex.Services.UserAndRole;
 using TelviRex.Services.VideoOutput;
 using TelviRex.Stream;
 using Xunit;
@@ -12,6 +14,52 @@ namespace Suite.Tests
 {
     public class TelviRexTests
     {
+        private static int FreePort()
+        {
+            var listener = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+            listener.Start();
+            int port = ((System.Net.IPEndPoint)listener.LocalEndpoint).Port;
+            listener.Stop();
+            return port;
+        }
+
+        [Fact]
+        public void BaseConnection_ReadsAndWritesTheCameraConfiguration()
+        {
+            using (var camera = new TelviRexCamera.Camera(FreePort(), "IXE20C"))
+            {
+                var connection = new TelviRexBaseConnection("127.0.0.1", 1, camera.Port, "admin", "secret");
+                Assert.True(connection.Connected);
+                Assert.Equal("HIGH", connection.ChangeVideoPair("HIGH", true, null).videoQuality.Value);
+                Assert.Contains("<videoQuality>HIGH</videoQuality><localQuality>1</localQuality>", camera.CameraConfiguration);
+                Assert.Equal(1, connection.GetCameraConfiguration().localQuality);
+                Assert.Null(connection.ChangeVideoPair(null, false, null));
+                Assert.False(new TelviRexBaseConnection("", 1, camera.Port, "admin", "secret").Connected);
+            }
+        }
+
+        [Fact]
+        public void UserAndRole_LogsInWithPasswordOrPinAndReportsTheDeviceState()
+        {
+            using (var camera = new TelviRexCamera.Camera(FreePort(), "IXE20C"))
+            {
+                camera.AddUser("admin", "secret", "1234");
+                var users = new UserAndRole("127.0.0.1", camera.Port, 1);
+                Assert.True(users.user_login("admin", "secret") > 0);
+                Assert.Throws<System.Web.Services.Protocols.SoapException>(() => users.user_login("admin", "wrong"));
+
+                Assert.Equal("2227", users.convert_to_pin("abc-7"));
+                users.user_pswd_to_pin("admin", "secret");
+                Assert.Equal("732738", camera.GetPin("admin"));
+                Assert.True(users.user_login_pin("admin", "732738") > 0);
+
+                camera.DeviceState.AddRange(new[] { "fan=ok", "temperature=41" });
+                var diagnostics = new DiagnosticReporting("127.0.0.1", camera.Port, 1);
+                diagnostics.GetDeviceState();
+                Assert.Equal(new[] { "fan=ok", "temperature=41" }, diagnostics.Result);
+            }
+        }
+
         [Fact]
         public void TelviRexTime_ParsesFormatsAndOrdersDeviceTimes()
         {

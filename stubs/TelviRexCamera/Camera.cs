@@ -1,0 +1,166 @@
+// Stand-in for a camera and the system manager, devices and a server that are not here: a small
+// SOAP 1.1 responder on 127.0.0.1 that answers, from the state it keeps, the operations of 002's
+// clients that the tests and the example call. It keeps a model number, the camera configuration
+// (as last written), the users with their passwords and PINs, and the device state lines. Any
+// other operation, and a failed login, is answered with a SOAP fault.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Text;
+using System.Threading;
+using System.Xml.Linq;
+
+namespace TelviRexCamera
+{
+    public sealed class Camera : IDisposable
+    {
+        private static readonly XNamespace Soap = "http://schemas.xmlsoap.org/soap/envelope/";
+        private const string ServiceUrn = "urn:schemas-dranetia-com:service:";
+
+        private readonly HttpListener _listener = new HttpListener();
+        private readonly Dictionary<string, Func<XElement, object[]>> _operations = new Dictionary<string, Func<XElement, object[]>>();
+        private readonly Dictionary<string, string[]> _users = new Dictionary<string, string[]>();
+        private XElement _cameraConfig = new XElement("cameraConfig");
+        private int _logins;
+
+        /// <summary>Answers on http://127.0.0.1:port/control/ until disposed.</summary>
+        public Camera(int port, string modelNumber)
+        {
+            Port = port;
+            ModelNumber = modelNumber;
+            DeviceState = new List<string>();
+            _operations["DranetiaConfiguration#GetModelNumber"] = request => new object[] { new XElement("modelNumber", ModelNumber) };
+            _operations["CameraConfiguration#GetConfiguration"] = request => new object[] { new XElement(_cameraConfig) };
+            _operations["CameraConfiguration#SetConfiguration"] = request =>
+            {
+                _cameraConfig = new XElement(Child(request, "cameraConfig"));
+                return new object[0];
+            };
+            _operations["UserAndRole#UserLogin"] = UserLogin;
+            _operations["UserAndRole#UserPswdSet"] = UserPswdSet;
+            _operations["DiagnosticReporting#GetPdDiagnostics"] = request => new object[]
+            {
+                new XElement("pdDiagnostics", DeviceState.Select(line => new XElement("pdDiag", line)))
+            };
+            _listener.Prefixes.Add(string.Format("http://127.0.0.1:{0}/control/", port));
+            _listener.Start();
+            new Thread(Serve) { IsBackground = true }.Start();
+        }
+
+        public int Port { get; private set; }
+        public string ModelNumber { get; set; }
+
+        /// <summary>The lines the device reports as its state.</summary>
+        public List<string> DeviceState { get; private set; }
+
+        /// <summary>The camera configuration as last written, without its element name.</summary>
+        public string CameraConfiguration
+        {
+            get { return string.Concat(_cameraConfig.Nodes()); }
+        }
+
+        public void AddUser(string name, string password, string pin)
+        {
+            _users[name] = new[] { password, pin };
+        }
+
+        /// <summary>The PIN a user logs in with now.</summary>
+        public string GetPin(string name)
+        {
+            return _users[name][1];
+        }
+
+        // A password is of type 1, a PIN of type 2; both travel in base 64.
+        private object[] UserLogin(XElement request)
+        {
+            string[] user = CheckPassword(request, "pswd");
+            return new object[] { new XElement("loginId", Interlocked.Increment(ref _logins)) };
+        }
+
+        private object[] UserPswdSet(XElement request)
+        {
+            string[] user = CheckPassword(request, "pswd");
+            XElement newPassword = Child(request, "pswdNew");
+            user[(string)Child(newPassword, "type") == "2" ? 1 : 0] = Decode(newPassword);
+            return new object[] { new XElement("response", "OK") };
+        }
+
+        private string[] CheckPassword(XElement request, string element)
+        {
+            string name = (string)Child(Child(request, "user"), "name");
+            XElement password = Child(request, element);
+            string[] user;
+            int index = (string)Child(password, "type") == "2" ? 1 : 0;
+            if (name == null || !_users.TryGetValue(name, out user) || user[index] != Decode(password))
+                throw new InvalidOperationException("Login failed.");
+            return user;
+        }
+
+        private static string Decode(XElement password)
+        {
+            return Encoding.ASCII.GetString(Convert.FromBase64String((string)Child(password, "data")));
+        }
+
+        private static XElement Child(XElement parent, string name)
+        {
+            return parent == null ? null : parent.Elements().FirstOrDefault(e => e.Name.LocalName == name);
+        }
+
+        private void Serve()
+        {
+            while (_listener.IsListening)
+            {
+                HttpListenerContext context;
+                try
+                {
+                    context = _listener.GetContext();
+                }
+                catch (Exception)
+                {
+                    return;
+                }
+                Answer(context);
+            }
+        }
+
+        private void Answer(HttpListenerContext context)
+        {
+            XElement reply;
+            int status = 200;
+            string action = (context.Request.Headers["SOAPAction"] ?? string.Empty).Trim('"');
+            try
+            {
+                XElement request = XDocument.Load(context.Request.InputStream).Root.Element(Soap + "Body").Elements().First();
+                string key = action.StartsWith(ServiceUrn) ? action.Substring(ServiceUrn.Length) : action;
+                string service = key.Split(':')[0];
+                string operation = key.Substring(key.IndexOf('#') + 1);
+                Func<XElement, object[]> answer;
+                if (!_operations.TryGetValue(service + "#" + operation, out answer))
+                    throw new NotSupportedException("The device does not offer " + action + ".");
+                object[] content;
+                lock (_operations)
+                    content = answer(request);
+                reply = new XElement(request.Name.Namespace + (operation + "Response"), new XAttribute(XNamespace.Xmlns + "u", request.Name.NamespaceName), content);
+            }
+            catch (Exception e)
+            {
+                status = 500;
+                reply = new XElement(Soap + "Fault", new XElement("faultcode", "soap:Server"), new XElement("faultstring", e.Message), new XElement("detail"));
+            }
+            var envelope = new XElement(Soap + "Envelope", new XAttribute(XNamespace.Xmlns + "soap", Soap.NamespaceName), new XElement(Soap + "Body", reply));
+            byte[] body = new UTF8Encoding(false).GetBytes(envelope.ToString(SaveOptions.DisableFormatting));
+            context.Response.StatusCode = status;
+            context.Response.ContentType = "text/xml; charset=utf-8";
+            context.Response.ContentLength64 = body.Length;
+            using (Stream output = context.Response.OutputStream)
+                output.Write(body, 0, body.Length);
+        }
+
+        public void Dispose()
+        {
+            _listener.Close();
+        }
+    }
+}
