@@ -1,8 +1,10 @@
 // Stand-in for a camera and the system manager, devices and a server that are not here: a small
 // SOAP 1.1 responder on 127.0.0.1 that answers, from the state it keeps, the operations of 002's
 // clients that the tests and the example call. It keeps a model number, the camera configuration
-// (as last written), the users with their passwords and PINs, and the device state lines. Any
-// other operation, and a failed login, is answered with a SOAP fault.
+// (as last written), the users with their passwords and PINs, the device state lines, and a PTZ
+// head: velocity, velocity limits and position as last written, the lens values, and the scripts
+// (presets and patterns) recorded, run and deleted. Any other operation, a failed login and a
+// script that is not there are answered with a SOAP fault.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -22,6 +24,8 @@ namespace TelviRexCamera
         private readonly HttpListener _listener = new HttpListener();
         private readonly Dictionary<string, Func<XElement, object[]>> _operations = new Dictionary<string, Func<XElement, object[]>>();
         private readonly Dictionary<string, string[]> _users = new Dictionary<string, string[]>();
+        private readonly Dictionary<string, XElement> _kept = new Dictionary<string, XElement>();
+        private readonly Dictionary<string, uint> _lens = new Dictionary<string, uint>();
         private XElement _cameraConfig = new XElement("cameraConfig");
         private int _logins;
 
@@ -44,6 +48,37 @@ namespace TelviRexCamera
             {
                 new XElement("pdDiagnostics", DeviceState.Select(line => new XElement("pdDiag", line)))
             };
+            Keep("PositioningControl", "VelocityLimits", "velocityLimits");
+            Keep("PositioningControl", "Velocity", "velocity");
+            Keep("PositioningControl", "Position", "position");
+            foreach (var value in new[] { "Zoom", "Focus", "Iris", "AutoIris", "AutoFocus", "SetMag", "SetMaxMag" })
+            {
+                string name = value;
+                _operations["LensControl#" + name] = request => { _lens[name] = ToNumber(request.Elements().First().Value); return new object[0]; };
+            }
+            _operations["LensControl#GetMag"] = request => new object[] { new XElement("magnification", Lens("SetMag")) };
+            _operations["LensControl#GetMaxMag"] = request => new object[] { new XElement("magnification", Lens("SetMaxMag")) };
+            Scripts = new List<string>();
+            _operations["ScriptControl#QueryScripts"] = request => new object[]
+            {
+                new XElement("scriptList", Scripts.Select(name => new XElement("script", new XElement("name", name))))
+            };
+            _operations["ScriptControl#BeginScript"] = request => { Recording = Text(request, "scriptName"); return new object[0]; };
+            _operations["ScriptControl#EndScript"] = request =>
+            {
+                string name = Text(request, "scriptName");
+                if (!Scripts.Contains(name))
+                    Scripts.Add(name);
+                Recording = null;
+                return new object[0];
+            };
+            _operations["ScriptControl#ExecuteScript"] = request =>
+            {
+                Running = Script(request);
+                return new object[] { new XElement("pid", Scripts.IndexOf(Running) + 1) };
+            };
+            _operations["ScriptControl#HaltScript"] = request => { Script(request); Running = null; return new object[0]; };
+            _operations["ScriptControl#DeleteScript"] = request => { Scripts.Remove(Script(request)); return new object[0]; };
             _listener.Prefixes.Add(string.Format("http://127.0.0.1:{0}/control/", port));
             _listener.Start();
             new Thread(Serve) { IsBackground = true }.Start();
@@ -59,6 +94,27 @@ namespace TelviRexCamera
         public string CameraConfiguration
         {
             get { return string.Concat(_cameraConfig.Nodes()); }
+        }
+
+        /// <summary>The scripts the head holds: presets ("PRESETn") and patterns ("PATTERNn").</summary>
+        public List<string> Scripts { get; private set; }
+
+        /// <summary>The script being recorded, and the one running; null when none.</summary>
+        public string Recording { get; private set; }
+        public string Running { get; private set; }
+
+        /// <summary>An element (velocity, velocityLimits, position) as last written; null before.</summary>
+        public XElement Kept(string element)
+        {
+            XElement kept;
+            return _kept.TryGetValue(element, out kept) ? kept : null;
+        }
+
+        /// <summary>The last value given to a lens operation (Zoom, Focus, Iris, SetMag …); 1 and 0 for on and off.</summary>
+        public uint Lens(string operation)
+        {
+            uint value;
+            return _lens.TryGetValue(operation, out value) ? value : 0;
         }
 
         public void AddUser(string name, string password, string pin)
@@ -96,6 +152,34 @@ namespace TelviRexCamera
             if (name == null || !_users.TryGetValue(name, out user) || user[index] != Decode(password))
                 throw new InvalidOperationException("Login failed.");
             return user;
+        }
+
+        // Get<Name> answers the element that Set<Name> (or InitializePosition) wrote last.
+        private void Keep(string service, string name, string element)
+        {
+            _operations[service + "#Get" + name] = request => new object[] { Kept(element) };
+            Func<XElement, object[]> set = request => { _kept[element] = new XElement(Child(request, element)); return new object[0]; };
+            _operations[service + "#Set" + name] = set;
+            if (name == "Position")
+                _operations[service + "#InitializePosition"] = set;
+        }
+
+        private string Script(XElement request)
+        {
+            string name = Text(request, "scriptName");
+            if (!Scripts.Contains(name))
+                throw new InvalidOperationException("No script " + name + ".");
+            return name;
+        }
+
+        private static string Text(XElement request, string name)
+        {
+            return (string)Child(request, name);
+        }
+
+        private static uint ToNumber(string value)
+        {
+            return value == "true" ? 1 : value == "false" ? 0 : uint.Parse(value);
         }
 
         private static string Decode(XElement password)

@@ -4,6 +4,7 @@ using System.Text;
 using System.Xml;
 using TelviRex;
 using TelviRex.Services.DiagnosticReporting;
+using TelviRex.Services.PositioningControl;
 using TelviRex.Services.StreamConfiguration;
 using TelviRex.Services.UserAndRole;
 using TelviRex.Services.VideoOutput;
@@ -35,6 +36,38 @@ namespace Suite.Tests
                 Assert.Equal(1, connection.GetCameraConfiguration().localQuality);
                 Assert.Null(connection.ChangeVideoPair(null, false, null));
                 Assert.False(new TelviRexBaseConnection("", 1, camera.Port, "admin", "secret").Connected);
+            }
+        }
+
+        [Fact]
+        public void PTZConnection_ScalesVelocityAndRunsPresetsAndPatternsAsScripts()
+        {
+            using (var camera = new TelviRexCamera.Camera(FreePort(), "IXE20C"))
+            {
+                camera.Scripts.AddRange(new[] { "PRESET1", "PATTERN2" });
+                var ptz = new TelviRexPTZConnection("127.0.0.1", 1, camera.Port, "admin", "secret");
+                Assert.True(ptz.Connected);
+
+                ptz.SetVelocityLimits(new VelocityLimits { rotation = new AxisLimits { xMin = 0, xMinSpecified = true, yMin = 0, yMinSpecified = true, yMax = 50, yMaxSpecified = true } });
+                ptz.SetVelocity(0.5, -2.0);
+                var rotation = camera.Kept("velocity").Element("rotation");
+                // An unreported pan maximum counts as 14000; the tilt is clamped to -100 %.
+                Assert.Equal(new[] { "7000", "-50" }, new[] { (string)rotation.Element("x"), (string)rotation.Element("y") });
+
+                ptz.SetPosition(new Velocity { rotation = new Xyz { x = 10, xSpecified = true, y = 20, ySpecified = true } });
+                Assert.Equal(20, ptz.GetPosition().rotation.y);
+                ptz.Zoom(Zoom.In);
+                ptz.SetMag(3);
+                Assert.Equal(new uint[] { 2, 3 }, new[] { camera.Lens("Zoom"), ptz.GetMag() });
+
+                ptz.SetPreset(3);
+                ptz.CallPreset(3);
+                Assert.Equal("PRESET3", camera.Running);
+                ptz.CallPattern(2, false);
+                Assert.Null(camera.Running);
+                ptz.DeletePreset(1);
+                Assert.Equal(new[] { "PATTERN2", "PRESET3" }, camera.Scripts);
+                Assert.Throws<System.Web.Services.Protocols.SoapException>(() => ptz.CallPreset(1));
             }
         }
 
