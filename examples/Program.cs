@@ -17,6 +17,7 @@ namespace Examples
             { "osd", OSDEditorExample.Run },
             { "plugin", PluginExample.Run },
             { "equation", EquationExample.Run },
+            { "telvirex", TelviRexExample.Run },
         };
 
         private static int Main(string[] args)
