@@ -3,8 +3,9 @@
 // clients that the tests and the example call. It keeps a model number, the camera configuration
 // (as last written), the users with their passwords and PINs, the device state lines, and a PTZ
 // head: velocity, velocity limits and position as last written, the lens values, and the scripts
-// (presets and patterns) recorded, run and deleted. Any other operation, a failed login and a
-// script that is not there are answered with a SOAP fault.
+// (presets and patterns) recorded, run and deleted; and the video sessions it has opened, with
+// their speed, pause and seek position. Any other operation, a failed login, and a script or
+// session that is not there are answered with a SOAP fault.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -79,6 +80,28 @@ namespace TelviRexCamera
             };
             _operations["ScriptControl#HaltScript"] = request => { Script(request); Running = null; return new object[0]; };
             _operations["ScriptControl#DeleteScript"] = request => { Scripts.Remove(Script(request)); return new object[0]; };
+            Sessions = new Dictionary<string, Session>();
+            _operations["VideoOutput#Connect"] = request =>
+            {
+                var parameters = new XElement(Child(request, "streamParameters"));
+                var session = Child(parameters, "streamSession");
+                if (session == null)
+                    parameters.Add(session = new XElement("streamSession"));
+                string id = "session" + (Sessions.Count + 1);
+                session.SetElementValue("sessionId", id);
+                Sessions[id] = new Session();
+                return new object[] { parameters, new XElement("asyncId", 1) };
+            };
+            _operations["VideoOutput#Disconnect"] = request => { Sessions.Remove(SessionId(request)); return new object[] { new XElement("asyncId", 1) }; };
+            _operations["StreamControl#Play"] = request => Move(request, 1);
+            _operations["StreamControl#Reverse"] = request => Move(request, -1);
+            _operations["StreamControl#Pause"] = request => { Sessions[SessionId(request)].Speed = 0; return new object[0]; };
+            _operations["StreamControl#Seek"] = request =>
+            {
+                Session session = Sessions[SessionId(request)];
+                session.Position = Text(request, "startTime");
+                return new object[] { new XElement("seekTime", session.Position) };
+            };
             _listener.Prefixes.Add(string.Format("http://127.0.0.1:{0}/control/", port));
             _listener.Start();
             new Thread(Serve) { IsBackground = true }.Start();
@@ -95,6 +118,16 @@ namespace TelviRexCamera
         {
             get { return string.Concat(_cameraConfig.Nodes()); }
         }
+
+        /// <summary>A video session: its speed (negative in reverse, 0 when paused) and the time sought.</summary>
+        public sealed class Session
+        {
+            public int Speed { get; set; }
+            public string Position { get; set; }
+        }
+
+        /// <summary>The open video sessions by id.</summary>
+        public Dictionary<string, Session> Sessions { get; private set; }
 
         /// <summary>The scripts the head holds: presets ("PRESETn") and patterns ("PATTERNn").</summary>
         public List<string> Scripts { get; private set; }
@@ -162,6 +195,20 @@ namespace TelviRexCamera
             _operations[service + "#Set" + name] = set;
             if (name == "Position")
                 _operations[service + "#InitializePosition"] = set;
+        }
+
+        private string SessionId(XElement request)
+        {
+            string id = Text(request, "sessionId");
+            if (id == null || !Sessions.ContainsKey(id))
+                throw new InvalidOperationException("No session " + id + ".");
+            return id;
+        }
+
+        private object[] Move(XElement request, int direction)
+        {
+            Sessions[SessionId(request)].Speed = direction * int.Parse(Text(request, "speed"));
+            return new object[] { new XElement("asyncId", 1), new XElement("streamPos", 0) };
         }
 
         private string Script(XElement request)

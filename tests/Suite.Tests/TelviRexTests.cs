@@ -6,6 +6,7 @@ using TelviRex;
 using TelviRex.Services.DiagnosticReporting;
 using TelviRex.Services.PositioningControl;
 using TelviRex.Services.StreamConfiguration;
+using TelviRex.Services.StreamControl;
 using TelviRex.Services.UserAndRole;
 using TelviRex.Services.VideoOutput;
 using TelviRex.Stream;
@@ -68,6 +69,33 @@ namespace Suite.Tests
                 ptz.DeletePreset(1);
                 Assert.Equal(new[] { "PATTERN2", "PRESET3" }, camera.Scripts);
                 Assert.Throws<System.Web.Services.Protocols.SoapException>(() => ptz.CallPreset(1));
+            }
+        }
+
+        [Fact]
+        public void VideoOutput_OpensASessionThatStreamControlPlaysPausesAndSeeks()
+        {
+            using (var camera = new TelviRexCamera.Camera(FreePort(), "IXE20C"))
+            {
+                var parameters = new StreamParameters { displayName = "Lobby" };
+                parameters.InitStreamSession("127.0.0.1", 5004, false);
+                new VideoOutput("127.0.0.1", camera.Port, 1).Connect(ref parameters);
+                string id = parameters.SessionID;
+                Assert.Equal("rtp://127.0.0.1:5004", parameters.streamSession.transportURL);
+
+                var control = new StreamControl("127.0.0.1", camera.Port, 1);
+                control.Play(id, 4);
+                Assert.Equal(4, camera.Sessions[id].Speed);
+                control.Reverse(id);
+                Assert.Equal(-1, camera.Sessions[id].Speed);
+                control.Pause(id);
+                Assert.Equal(0, camera.Sessions[id].Speed);
+                long time = new TelviRexTime("2026-12-15T10:05:00.000").ToFileTimeUtc();
+                Assert.Equal(time, control.Seek(id, time));
+                Assert.Equal("2026-12-15T10:05:00.000", camera.Sessions[id].Position);
+
+                new VideoOutput("127.0.0.1", camera.Port, 1).Disconnect(id);
+                Assert.Throws<System.Web.Services.Protocols.SoapException>(() => control.Play(id));
             }
         }
 
