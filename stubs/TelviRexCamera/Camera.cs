@@ -4,7 +4,8 @@
 // (as last written), the users with their passwords and PINs, the device state lines, and a PTZ
 // head: velocity, velocity limits and position as last written, the lens values, and the scripts
 // (presets and patterns) recorded, run and deleted; and the video sessions it has opened, with
-// their speed, pause and seek position. Any other operation, a failed login, and a script or
+// their speed, pause and seek position; and the settings of its streams, whose options it works out
+// from what it can encode (JPEG or H264; sizes and frame rates; quality or bitrate). Any other operation, a failed login, and a script or
 // session that is not there are answered with a SOAP fault.
 using System;
 using System.Collections.Generic;
@@ -25,6 +26,7 @@ namespace TelviRexCamera
         private readonly HttpListener _listener = new HttpListener();
         private readonly Dictionary<string, Func<XElement, object[]>> _operations = new Dictionary<string, Func<XElement, object[]>>();
         private readonly Dictionary<string, string[]> _users = new Dictionary<string, string[]>();
+        private readonly Dictionary<string, List<XElement>> _streams = new Dictionary<string, List<XElement>>();
         private readonly Dictionary<string, XElement> _kept = new Dictionary<string, XElement>();
         private readonly Dictionary<string, uint> _lens = new Dictionary<string, uint>();
         private XElement _cameraConfig = new XElement("cameraConfig");
@@ -102,6 +104,35 @@ namespace TelviRexCamera
                 session.Position = Text(request, "startTime");
                 return new object[] { new XElement("seekTime", session.Position) };
             };
+            _streams["video/1"] = new List<XElement>
+            {
+                SettingElement("encoding", "stringValue", "H264"),
+                new XElement("setting", new XElement("name", "resolution"), new XElement("resolutionValue", new XElement("width", 1280), new XElement("height", 720))),
+                SettingElement("framerate", "decimalValue", "30"),
+            };
+            _operations["StreamConfiguration#GetAllSettings"] = request => new object[]
+            {
+                new XElement("streamSettingsList", _streams.Where(stream => stream.Key.StartsWith(Text(request, "streamType") + "/")).Select(stream => StreamSettings(stream.Key, stream.Value)))
+            };
+            _operations["StreamConfiguration#SaveAllSettings"] = request =>
+            {
+                foreach (XElement stream in Child(request, "streamSettingsList").Elements())
+                    _streams[Key(Child(stream, "stream"))] = Child(stream, "settings").Elements().Select(e => new XElement(e)).ToList();
+                return new object[0];
+            };
+            _operations["StreamConfiguration#GetCurrentConfiguration"] = request => new object[]
+            {
+                new XElement("result", _streams[Key(Child(request, "stream"))].Select(e => new XElement(e)))
+            };
+            _operations["StreamConfiguration#QueryOptions"] = request => new object[]
+            {
+                new XElement("result", Options(Child(request, "filter") == null ? new XElement[0] : Child(request, "filter").Elements()))
+            };
+            _operations["StreamConfiguration#QueryAllOptions"] = request => new object[]
+            {
+                new XElement("result", Child(request, "streamSettingsList").Elements().Select(stream => new XElement("streamInfo",
+                    new XElement(Child(stream, "stream")), new XElement("result", Options(Child(stream, "settings").Elements())))))
+            };
             _listener.Prefixes.Add(string.Format("http://127.0.0.1:{0}/control/", port));
             _listener.Start();
             new Thread(Serve) { IsBackground = true }.Start();
@@ -124,6 +155,13 @@ namespace TelviRexCamera
         {
             public int Speed { get; set; }
             public string Position { get; set; }
+        }
+
+        /// <summary>The value of a stream's setting ("video", 1, "encoding"), as text; null when not set.</summary>
+        public string StreamSetting(string type, int id, string name)
+        {
+            XElement setting = _streams[type + "/" + id].FirstOrDefault(e => (string)Child(e, "name") == name);
+            return setting == null ? null : string.Concat(setting.Elements().Skip(1).Select(e => e.HasElements ? string.Join("x", e.Elements().Select(v => v.Value)) : e.Value));
         }
 
         /// <summary>The open video sessions by id.</summary>
@@ -195,6 +233,46 @@ namespace TelviRexCamera
             _operations[service + "#Set" + name] = set;
             if (name == "Position")
                 _operations[service + "#InitializePosition"] = set;
+        }
+
+        private static string Key(XElement stream)
+        {
+            return Text(stream, "type") + "/" + Text(stream, "id");
+        }
+
+        private static XElement SettingElement(string name, string kind, object value)
+        {
+            return new XElement("setting", new XElement("name", name), new XElement(kind, value));
+        }
+
+        private static XElement StreamSettings(string key, List<XElement> settings)
+        {
+            string[] parts = key.Split('/');
+            return new XElement("streamIDSettings",
+                new XElement("stream", new XElement("type", parts[0]), new XElement("id", parts[1])),
+                new XElement("settings", settings.Select(e => new XElement(e))));
+        }
+
+        // What the camera can encode: JPEG up to 1280x720, H264 up to 1920x1080; 1920x1080 at no
+        // more than 15 fps; JPEG by quality (1-100), H264 by bitrate.
+        private static IEnumerable<XElement> Options(IEnumerable<XElement> filter)
+        {
+            Func<string, XElement> value = name => filter.Where(e => (string)Child(e, "name") == name).Select(e => e.Elements().Skip(1).FirstOrDefault()).FirstOrDefault();
+            string encoding = (string)value("encoding");
+            XElement resolution = value("resolution");
+            var sizes = new List<int[]> { new[] { 640, 480 }, new[] { 1280, 720 } };
+            if (encoding != "JPEG")
+                sizes.Add(new[] { 1920, 1080 });
+            var rates = resolution != null && (int)Child(resolution, "width") >= 1920 ? new[] { "7.5", "15" } : new[] { "7.5", "15", "30" };
+            yield return new XElement("settingOptions", new XElement("name", "encoding"),
+                new XElement("stringEnumeration", new XElement("value", "JPEG"), new XElement("value", "H264")));
+            yield return new XElement("settingOptions", new XElement("name", "resolution"),
+                new XElement("resolutionEnumeration", sizes.Select(size => new XElement("value", new XElement("width", size[0]), new XElement("height", size[1])))));
+            yield return new XElement("settingOptions", new XElement("name", "framerate"),
+                new XElement("decimalEnumeration", rates.Select(rate => new XElement("value", rate))));
+            yield return encoding == "JPEG"
+                ? new XElement("settingOptions", new XElement("name", "quality"), new XElement("intRange", new XElement("minValue", 1), new XElement("maxValue", 100)))
+                : new XElement("settingOptions", new XElement("name", "bitrate"), new XElement("intRange", new XElement("minValue", 64000), new XElement("maxValue", 8000000)));
         }
 
         private string SessionId(XElement request)

@@ -73,6 +73,25 @@ namespace Suite.Tests
         }
 
         [Fact]
+        public void StreamConfiguration_QueriesOptionsAndSavesSettings()
+        {
+            using (var camera = new TelviRexCamera.Camera(FreePort(), "IXE20C"))
+            {
+                var config = new StreamConfiguration("127.0.0.1", camera.Port, 1);
+                Assert.Equal(new[] { "JPEG", "H264" }, config.GetAllVideoEncodings(1));
+                Assert.Equal(new[] { "640x480", "1280x720" }, Array.ConvertAll(config.GetAllResolutions(1, "JPEG"), r => r.ToString()));
+                Assert.Equal(new[] { 7.5m, 15m }, config.GetAllFrameRates(1, "H264", new Resolution(1920, 1080)));
+                var quality = config.GetQualityRange(1, "JPEG", new Resolution(640, 480), 15m);
+                Assert.Equal(new[] { 1, 100 }, new[] { quality.minValue, quality.maxValue });
+                Assert.Equal(8000000, config.GetQualityRange(1, "H264", new Resolution(640, 480)).maxValue);
+
+                config.ConfigureJPEG(1, 640, 480, 15m, false, 80);
+                Assert.Equal(new[] { "JPEG", "640x480", "80" }, new[] { camera.StreamSetting("video", 1, "encoding"), camera.StreamSetting("video", 1, "resolution"), camera.StreamSetting("video", 1, "bitrate") });
+                Assert.Equal("JPEG; 640x480; 15 fps; quality = 80", config.GetCurrentConfiguration(1).ToString());
+            }
+        }
+
+        [Fact]
         public void VideoOutput_OpensASessionThatStreamControlPlaysPausesAndSeeks()
         {
             using (var camera = new TelviRexCamera.Camera(FreePort(), "IXE20C"))
