@@ -5,7 +5,9 @@
 // head: velocity, velocity limits and position as last written, the lens values, and the scripts
 // (presets and patterns) recorded, run and deleted; and the video sessions it has opened, with
 // their speed, pause and seek position; and the settings of its streams, whose options it works out
-// from what it can encode (JPEG or H264; sizes and frame rates; quality or bitrate). Any other operation, a failed login, and a script or
+// from what it can encode (JPEG or H264; sizes and frame rates; quality or bitrate). As the system
+// manager it keeps a registry of devices, lists them by type two to a page, and serves each
+// device's description (its UDN and a control URL that names its channel). Any other operation, a failed login, and a script or
 // session that is not there are answered with a SOAP fault.
 using System;
 using System.Collections.Generic;
@@ -29,6 +31,9 @@ namespace TelviRexCamera
         private readonly Dictionary<string, List<XElement>> _streams = new Dictionary<string, List<XElement>>();
         private readonly Dictionary<string, XElement> _kept = new Dictionary<string, XElement>();
         private readonly Dictionary<string, uint> _lens = new Dictionary<string, uint>();
+        private readonly List<Device> _devices = new List<Device>();
+        private readonly Dictionary<int, List<Device>> _queries = new Dictionary<int, List<Device>>();
+        private const int PageSize = 2;
         private XElement _cameraConfig = new XElement("cameraConfig");
         private int _logins;
 
@@ -133,7 +138,22 @@ namespace TelviRexCamera
                 new XElement("result", Child(request, "streamSettingsList").Elements().Select(stream => new XElement("streamInfo",
                     new XElement(Child(stream, "stream")), new XElement("result", Options(Child(stream, "settings").Elements())))))
             };
+            _operations["DeviceRegistry#GetDevices"] = request =>
+            {
+                string type = (string)Child(Child(Child(request, "upnpDvcQuery"), "dvcTypeQueryStrs"), "item");
+                var found = _devices.Where(d => type == null || d.Attributes["SYS_UpnpDeviceType"] == type).ToList();
+                return new object[] { new XElement("stateDeltaSeqNum", _devices.Count), PageOf(found, 0, "page") };
+            };
+            _operations["DeviceRegistry#GetPage"] = request =>
+            {
+                XElement pageRequest = Child(request, "pageReq");
+                List<Device> found;
+                if (!_queries.TryGetValue(int.Parse(Text(pageRequest, "queryId")), out found))
+                    throw new InvalidOperationException("No query " + Text(pageRequest, "queryId") + ".");
+                return new object[] { PageOf(found, int.Parse(Text(pageRequest, "next")), "page") };
+            };
             _listener.Prefixes.Add(string.Format("http://127.0.0.1:{0}/control/", port));
+            _listener.Prefixes.Add(string.Format("http://127.0.0.1:{0}/description/", port));
             _listener.Start();
             new Thread(Serve) { IsBackground = true }.Start();
         }
@@ -162,6 +182,29 @@ namespace TelviRexCamera
         {
             XElement setting = _streams[type + "/" + id].FirstOrDefault(e => (string)Child(e, "name") == name);
             return setting == null ? null : string.Concat(setting.Elements().Skip(1).Select(e => e.HasElements ? string.Join("x", e.Elements().Select(v => v.Value)) : e.Value));
+        }
+
+        /// <summary>A device the system manager knows: its UDN, state, channel and attributes.</summary>
+        public sealed class Device
+        {
+            public string Udn { get; set; }
+            public string State { get; set; }
+            public int Channel { get; set; }
+            public Dictionary<string, string> Attributes { get; set; }
+        }
+
+        /// <summary>
+        /// Registers a device of a type ("Camera", "Encoder" …) on a channel of this camera; its
+        /// description is served here and named in its SYS_UpnpDevDescUrl attribute.
+        /// </summary>
+        public Device AddDevice(string udn, string type, int channel, IDictionary<string, string> attributes)
+        {
+            var device = new Device { Udn = udn, State = "1", Channel = channel, Attributes = new Dictionary<string, string>(attributes) };
+            device.Attributes["SYS_UpnpDeviceType"] = "urn:schemas-dranetia-com:device:" + type + ":1";
+            device.Attributes["SYS_UpnpDevDescUrl"] = string.Format("http://127.0.0.1:{0}/description/{1}.xml", Port, _devices.Count + 1);
+            lock (_operations)
+                _devices.Add(device);
+            return device;
         }
 
         /// <summary>The open video sessions by id.</summary>
@@ -233,6 +276,30 @@ namespace TelviRexCamera
             _operations[service + "#Set" + name] = set;
             if (name == "Position")
                 _operations[service + "#InitializePosition"] = set;
+        }
+
+        // A page of the devices found from index first on; when more follow, pageResp names the
+        // query and where the next page starts.
+        private XElement PageOf(List<Device> found, int first, string name)
+        {
+            var page = new XElement(name);
+            if (first + PageSize < found.Count)
+            {
+                int query = _queries.Count + 1;
+                _queries[query] = found;
+                page.Add(new XElement("pageResp", new XElement("queryId", query), new XElement("next", first + PageSize)));
+            }
+            foreach (Device device in found.Skip(first).Take(PageSize))
+                page.Add(new XElement("item", new XElement("udn", device.Udn), new XElement("state", device.State),
+                    new XElement("attrs", device.Attributes.Select(a => new XElement("item", new XElement("name", a.Key), new XElement("value", a.Value))))));
+            return page;
+        }
+
+        private XElement Description(int index)
+        {
+            Device device = _devices[index - 1];
+            return new XElement("root", new XElement("device", new XElement("UDN", device.Udn),
+                new XElement("controlURL", string.Format("http://127.0.0.1:{0}/control/CameraConfiguration-{1}", Port, device.Channel))));
         }
 
         private static string Key(XElement stream)
@@ -336,6 +403,17 @@ namespace TelviRexCamera
 
         private void Answer(HttpListenerContext context)
         {
+            if (context.Request.HttpMethod == "GET")
+            {
+                string file = context.Request.Url.Segments.Last();
+                int index;
+                XElement description = null;
+                lock (_operations)
+                    if (int.TryParse(Path.GetFileNameWithoutExtension(file), out index) && index >= 1 && index <= _devices.Count)
+                        description = Description(index);
+                Send(context, description == null ? 404 : 200, description == null ? new byte[0] : new UTF8Encoding(false).GetBytes(description.ToString()));
+                return;
+            }
             XElement reply;
             int status = 200;
             string action = (context.Request.Headers["SOAPAction"] ?? string.Empty).Trim('"');
@@ -359,7 +437,11 @@ namespace TelviRexCamera
                 reply = new XElement(Soap + "Fault", new XElement("faultcode", "soap:Server"), new XElement("faultstring", e.Message), new XElement("detail"));
             }
             var envelope = new XElement(Soap + "Envelope", new XAttribute(XNamespace.Xmlns + "soap", Soap.NamespaceName), new XElement(Soap + "Body", reply));
-            byte[] body = new UTF8Encoding(false).GetBytes(envelope.ToString(SaveOptions.DisableFormatting));
+            Send(context, status, new UTF8Encoding(false).GetBytes(envelope.ToString(SaveOptions.DisableFormatting)));
+        }
+
+        private static void Send(HttpListenerContext context, int status, byte[] body)
+        {
             context.Response.StatusCode = status;
             context.Response.ContentType = "text/xml; charset=utf-8";
             context.Response.ContentLength64 = body.Length;

@@ -3,6 +3,8 @@ using System.IO;
 using System.Text;
 using System.Xml;
 using TelviRex;
+using System.Collections.Generic;
+using TelviRex.Services.DeviceRegistry;
 using TelviRex.Services.DiagnosticReporting;
 using TelviRex.Services.PositioningControl;
 using TelviRex.Services.StreamConfiguration;
@@ -23,6 +25,40 @@ namespace Suite.Tests
             int port = ((System.Net.IPEndPoint)listener.LocalEndpoint).Port;
             listener.Stop();
             return port;
+        }
+
+        [Fact]
+        public void DeviceRegistry_DiscoversDevicesPageByPageAndSavesAndLoadsItsTable()
+        {
+            // DeviceRegistry asks the system manager at its fixed port, 60001, of the address given.
+            using (var manager = new TelviRexCamera.Camera(60001, "SM"))
+            {
+                manager.AddDevice("uuid:cam-1", "Camera", 1, new Dictionary<string, string> { { "SYS_UpnpFriendlyName", "Lobby" }, { "CameraNumber", "1" } });
+                manager.AddDevice("uuid:cam-2", "Camera", 2, new Dictionary<string, string> { { "friendlyName", "Yard" }, { "SYS_UpnpFriendlyName", "cam2" }, { "CameraNumber", "2" } });
+                manager.AddDevice("uuid:cam-3", "Camera", 3, new Dictionary<string, string> { { "SYS_UpnpFriendlyName", "Lobby" }, { "CameraNumber", "3" } });
+                manager.AddDevice("uuid:enc-1", "Encoder", 1, new Dictionary<string, string> { { "SYS_UpnpFriendlyName", "Encoder" } });
+
+                var registry = new DeviceRegistry("127.0.0.1");
+                registry.InitDevices();
+                Assert.True(registry.IsConnected);
+                Assert.Equal("uuid:cam-2", registry.GetFriendlyUDN("Yard"));
+                Assert.Equal("uuid:cam-3", registry.GetFriendlyUDN("Lobby:uuid:cam-3"));
+                Assert.Equal("uuid:cam-3", registry.GetCamNumberUDN("3"));
+                Assert.Equal("Encoder", registry.GetDeviceAttrs("uuid:enc-1")["type"]);
+                Assert.Equal("2", registry.GetChannelNumber("uuid:cam-2"));
+                var connection = new TelviRexBaseConnection("uuid:cam-3", registry);
+                Assert.True(connection.Connected);
+                Assert.Equal(3u, connection.ChannelNumber);
+
+                string file = Path.GetTempFileName();
+                registry.Serialize(file);
+                var loaded = new DeviceRegistry("127.0.0.1");
+                Assert.True(loaded.DeSerialize(file));
+                File.Delete(file);
+                Assert.Equal("uuid:cam-3", loaded.GetCamNumberUDN("3"));
+                Assert.Equal("uuid:cam-2", loaded.GetFriendlyUDN("Yard"));
+                Assert.Equal("2", loaded.GetDeviceAttrs("uuid:cam-2")["channelNumber"]);
+            }
         }
 
         [Fact]

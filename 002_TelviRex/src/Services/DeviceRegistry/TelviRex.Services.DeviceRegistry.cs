@@ -239,7 +239,9 @@ namespace TelviRex.Services.DeviceRegistry {
                 System.Collections.Hashtable devices;
                 for (System.Collections.IDictionaryEnumerator udnEnum = udnTable.GetEnumerator(); udnEnum.MoveNext(); ) {
                     entry = (System.Collections.DictionaryEntry)udnEnum.Current;
-                    devices = (System.Collections.Hashtable)entry.Value;
+                    devices = entry.Value as System.Collections.Hashtable;
+                    if (devices == null)
+                        continue;                                         // the seq num, written above
 
                     xmlWriter.WriteStartElement("", itemElement, "");
                     xmlWriter.WriteStartElement("", udnLowerCaseElement, "");
