@@ -245,7 +245,7 @@ namespace TelviRexCamera
         // A password is of type 1, a PIN of type 2; both travel in base 64.
         private object[] UserLogin(XElement request)
         {
-            string[] user = CheckPassword(request, "pswd");
+            CheckPassword(request, "pswd");
             return new object[] { new XElement("loginId", Interlocked.Increment(ref _logins)) };
         }
 
