@@ -142,7 +142,7 @@ namespace TelviRexCamera
             {
                 string type = (string)Child(Child(Child(request, "upnpDvcQuery"), "dvcTypeQueryStrs"), "item");
                 var found = _devices.Where(d => type == null || d.Attributes["SYS_UpnpDeviceType"] == type).ToList();
-                return new object[] { new XElement("stateDeltaSeqNum", _devices.Count), PageOf(found, 0, "page") };
+                return new object[] { new XElement("stateDeltaSeqNum", _devices.Count), PageOf(found, 0) };
             };
             _operations["DeviceRegistry#GetPage"] = request =>
             {
@@ -150,7 +150,7 @@ namespace TelviRexCamera
                 List<Device> found;
                 if (!_queries.TryGetValue(int.Parse(Text(pageRequest, "queryId")), out found))
                     throw new InvalidOperationException("No query " + Text(pageRequest, "queryId") + ".");
-                return new object[] { PageOf(found, int.Parse(Text(pageRequest, "next")), "page") };
+                return new object[] { PageOf(found, int.Parse(Text(pageRequest, "next"))) };
             };
             _listener.Prefixes.Add(string.Format("http://127.0.0.1:{0}/control/", port));
             _listener.Prefixes.Add(string.Format("http://127.0.0.1:{0}/description/", port));
@@ -280,9 +280,9 @@ namespace TelviRexCamera
 
         // A page of the devices found from index first on; when more follow, pageResp names the
         // query and where the next page starts.
-        private XElement PageOf(List<Device> found, int first, string name)
+        private XElement PageOf(List<Device> found, int first)
         {
-            var page = new XElement(name);
+            var page = new XElement("page");
             if (first + PageSize < found.Count)
             {
                 int query = _queries.Count + 1;
