@@ -1,5 +1,7 @@
 using System.Windows;
 using System.Windows.Interop;
+using System.Windows.Threading;
+using Dranetia.AccessXpert.AccessXpertInstaller.BootstrapperUI.Enums;
 
 namespace Dranetia.AccessXpert.AccessXpertInstaller.BootstrapperUI
 {
@@ -18,7 +20,16 @@ namespace Dranetia.AccessXpert.AccessXpertInstaller.BootstrapperUI
             DataContext = viewModel;
             _mainWindow = this;
             SourceInitialized += (sender, e) => viewModel.Hwnd = new WindowInteropHelper(this).Handle;
-            Closed += (sender, e) => viewModel.Canceled = true;
+            Closing += (sender, e) =>
+            {
+                // While applying, the window stays open so that the engine can finish or roll
+                // back; once the apply is complete, closing ends setup.
+                bool applying = viewModel.BurnInstallationState == BurnInstallationState.Applying;
+                if (!applying && viewModel.Canceled)
+                    Dispatcher.BeginInvokeShutdown(DispatcherPriority.Normal);
+                viewModel.Canceled = true;
+                e.Cancel = applying;
+            };
         }
     }
 }

@@ -359,12 +359,12 @@ namespace Dranetia.AccessXpert.AccessXpertInstaller.BootstrapperUI
                                                                 DSClientSDKIsInstalled = true;
                                                         }
                                                         this.Model.Bootstrapper.Engine.Log(LogLevel.Debug, "ShouldInstallDSClientSDK =  " + DSClientSDKIsInstalled.ToString() + this.Model.Bootstrapper.Engine.NumericVariables["DSClientSDKIsInstalled"]);
-                                                        // Apply is called here before PlanAction; the order
-                                                        // of these two calls decides what the engine
-                                                        // receives.
-                                                        ApplyAction();
+                                                        // The engine handles requests in the order they
+                                                        // are made and applies only what was planned, so
+                                                        // the uninstall is planned first.
                                                         this.Model.Bootstrapper.Engine.Log(LogLevel.Debug, "Starting PlanAction");
                                                         PlanAction(LaunchAction.Uninstall);
+                                                        ApplyAction();
                                                         // Shutdown is only queued; the Engine.Quit call in
                                                         // Run follows once the loop ends.
                                                         Bootstrapper.Dispatcher.InvokeShutdown();

@@ -141,7 +141,8 @@ namespace Equations.Translators
 
     /// <summary>
     /// Writes an equation as text: a comparison as "Name = value" (text values quoted), a
-    /// combination as its operands joined by the operator, in parentheses when nested.
+    /// combination as the operands that write something joined by the operator, in parentheses
+    /// when nested.
     /// </summary>
     public sealed class LogicalTextTranslator
     {
@@ -165,11 +166,15 @@ namespace Equations.Translators
             if (leaf != null)
                 return leaf.Object is string ? "'" + leaf.Object + "'" : Convert.ToString(leaf.Object, CultureInfo.InvariantCulture);
             var logical = condition as LogicalCondition;
-            if (logical == null || logical.Operands.Count == 0)
+            if (logical == null)
                 return string.Empty;
-            if (logical.Operands.Count == 1)
-                return Translate(logical.Operands[0], nested);
-            var text = string.Join(" " + logical.Operator + " ", logical.Operands.Select(o => Translate(o, true)));
+            // Operands that write nothing (a group with no values) are left out before joining.
+            var operands = logical.Operands.Where(o => Translate(o, true).Length > 0).ToList();
+            if (operands.Count == 0)
+                return string.Empty;
+            if (operands.Count == 1)
+                return Translate(operands[0], nested);
+            var text = string.Join(" " + logical.Operator + " ", operands.Select(o => Translate(o, true)));
             return nested && logical.Operator != LogicalOperator.Equal ? "(" + text + ")" : text;
         }
     }

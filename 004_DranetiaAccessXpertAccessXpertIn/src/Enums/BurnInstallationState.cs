@@ -1,13 +1,14 @@
 namespace Dranetia.AccessXpert.AccessXpertInstaller.BootstrapperUI.Enums
 {
     /// <summary>
-    /// Where the bundle stands: detecting, found installed or not, or being applied.
+    /// Where the bundle stands: detecting, found installed or not, being applied, or applied.
     /// </summary>
     public enum BurnInstallationState
     {
         Initializing,
         Present,
         NotPresent,
-        Applying
+        Applying,
+        Applied
     }
 }

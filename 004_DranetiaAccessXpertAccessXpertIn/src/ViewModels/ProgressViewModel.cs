@@ -85,6 +85,7 @@ namespace Dranetia.AccessXpert.AccessXpertInstaller.BootstrapperUI.ViewModels
         private void ApplyComplete(object sender, ApplyCompleteEventArgs e)
         {
             Model.FinalResult = e.Status;
+            MainWindowViewModel.BurnInstallationState = BurnInstallationState.Applied;
             if (e.Status >= 0 && !MainWindowViewModel.Canceled)
             {
                 if (Model.PlannedAction == LaunchAction.Uninstall)
