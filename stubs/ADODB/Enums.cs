@@ -13,33 +13,32 @@ namespace ADODB
 
     public enum FieldAttributeEnum
     {
-        adFldUnspecified = -1, adFldMayDefer = 2, adFldUpdatable = 4, adFldUnknownUpdatable = 8, adFldFixed = 16,
-        adFldIsNullable = 32, adFldMayBeNull = 64, adFldLong = 128,
+        adFldUnspecified = -1, adFldIsNullable = 32,
     }
 
     public enum ParameterDirectionEnum
     {
-        adParamUnknown = 0, adParamInput = 1, adParamOutput = 2, adParamInputOutput = 3, adParamReturnValue = 4,
+        adParamInput = 1, adParamOutput = 2, adParamInputOutput = 3, adParamReturnValue = 4,
     }
 
     public enum CommandTypeEnum
     {
-        adCmdUnspecified = -1, adCmdText = 1, adCmdTable = 2, adCmdStoredProc = 4, adCmdUnknown = 8, adCmdFile = 256, adCmdTableDirect = 512,
+        adCmdUnspecified = -1, adCmdText = 1, adCmdStoredProc = 4, adCmdUnknown = 8, adCmdTableDirect = 512,
     }
 
     public enum CursorLocationEnum
     {
-        adUseNone = 1, adUseServer = 2, adUseClient = 3,
+        adUseServer = 2, adUseClient = 3,
     }
 
     public enum CursorTypeEnum
     {
-        adOpenUnspecified = -1, adOpenForwardOnly = 0, adOpenKeyset = 1, adOpenDynamic = 2, adOpenStatic = 3,
+        adOpenUnspecified = -1, adOpenForwardOnly = 0, adOpenStatic = 3,
     }
 
     public enum LockTypeEnum
     {
-        adLockUnspecified = -1, adLockReadOnly = 1, adLockPessimistic = 2, adLockOptimistic = 3, adLockBatchOptimistic = 4,
+        adLockUnspecified = -1, adLockReadOnly = 1, adLockOptimistic = 3, adLockBatchOptimistic = 4,
     }
 
     public enum StringFormatEnum
@@ -54,7 +53,7 @@ namespace ADODB
 
     public enum AffectEnum
     {
-        adAffectCurrent = 1, adAffectGroup = 2, adAffectAll = 3,
+        adAffectCurrent = 1, adAffectAll = 3,
     }
 
     public enum ObjectStateEnum

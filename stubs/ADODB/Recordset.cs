@@ -168,13 +168,6 @@ namespace ADODB
             _position = NextVisible(_position, 1);
         }
 
-        public void MovePrevious()
-        {
-            if (BOF)
-                throw new InvalidOperationException("Either BOF or EOF is True, or the current record has been deleted.");
-            _position = NextVisible(_position, -1);
-        }
-
         /// <summary>
         /// Searches for the first row that meets a "Column operator value" criterion (=, &lt;&gt;,
         /// &lt;, &gt;, &lt;=, &gt;=, LIKE with * or %), starting at Start or at the current row; a

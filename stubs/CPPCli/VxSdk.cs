@@ -21,8 +21,7 @@ namespace CPPCli
             LicenseInvalidated,
             LicenseFeatureWrongMasterSystem,
             ConnectingFailure,
-            NoSystem,
-            Unauthorized
+            NoSystem
         }
     }
 
@@ -92,7 +91,7 @@ namespace CPPCli
 
     public class DataInterface
     {
-        public enum StreamProtocols { Unknown, Http, RtspSdp, RtspRtp, MjpegPull }
+        public enum StreamProtocols { Unknown, Http, RtspSdp }
 
         public StreamProtocols Protocol { get; set; }
         public string DataEncodingId { get; set; } = string.Empty;
@@ -103,8 +102,8 @@ namespace CPPCli
 
     public class DataSource : IDisposable
     {
-        public enum States { Unknown, Running, Stopped }
-        public enum Types { Unknown, Live, Recorded }
+        public enum States { Unknown, Running }
+        public enum Types { Unknown, Live }
 
         public string Id { get; set; }
         public string Name { get; set; }
@@ -171,8 +170,8 @@ namespace CPPCli
 
     public class Export
     {
-        public enum Formats { Unknown, MkvZip, NativeSDK }
-        public enum States { Unknown, Pending, Exporting, Successful, Failed }
+        public enum Formats { Unknown, NativeSDK }
+        public enum States { Unknown, Pending, Exporting, Successful }
 
         public States Status { get; set; }
         public int Percentage { get; set; }
@@ -190,7 +189,7 @@ namespace CPPCli
 
     public class StreamingEvent
     {
-        public enum EventTypes { Unknown, Started, Stopped }
+        public enum EventTypes { Unknown, Stopped }
 
         public EventTypes EventType { get; set; }
     }

@@ -6,7 +6,7 @@ using System.Windows;
 
 namespace System.ComponentModel
 {
-    public static class PropertyChangedEventManager
+    internal static class PropertyChangedEventManager
     {
         private sealed class Subscription
         {

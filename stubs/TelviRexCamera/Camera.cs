@@ -71,13 +71,12 @@ namespace TelviRexCamera
             {
                 new XElement("scriptList", Scripts.Select(name => new XElement("script", new XElement("name", name))))
             };
-            _operations["ScriptControl#BeginScript"] = request => { Recording = Text(request, "scriptName"); return new object[0]; };
+            _operations["ScriptControl#BeginScript"] = request => new object[0];
             _operations["ScriptControl#EndScript"] = request =>
             {
                 string name = Text(request, "scriptName");
                 if (!Scripts.Contains(name))
                     Scripts.Add(name);
-                Recording = null;
                 return new object[0];
             };
             _operations["ScriptControl#ExecuteScript"] = request =>
@@ -213,8 +212,7 @@ namespace TelviRexCamera
         /// <summary>The scripts the head holds: presets ("PRESETn") and patterns ("PATTERNn").</summary>
         public List<string> Scripts { get; private set; }
 
-        /// <summary>The script being recorded, and the one running; null when none.</summary>
-        public string Recording { get; private set; }
+        /// <summary>The script running; null when none.</summary>
         public string Running { get; private set; }
 
         /// <summary>An element (velocity, velocityLimits, position) as last written; null before.</summary>

@@ -190,12 +190,7 @@ namespace Zenvito.Client.Sources
     {
         public RemoteStreamArgs(bool limitReached, int maxRemoteStreams)
         {
-            LimitReached = limitReached;
-            MaxRemoteStreams = maxRemoteStreams;
         }
-
-        public bool LimitReached { get; }
-        public int MaxRemoteStreams { get; }
     }
 
     /// <summary>A stream that failed to render to a destination.</summary>

@@ -1,6 +1,7 @@
 // Stand-in for the native XPA file-information reader: the statistics of one data file, read from
-// its companion index (see XpaIndex.cs for the format).
+// its companion index (see XpaIndex.cs for the format and the lookup).
 using System;
+using System.IO;
 using ZenvitoFileProvider;
 
 namespace XPAFileInfo
@@ -11,7 +12,10 @@ namespace XPAFileInfo
 
         public void Open(string fileName, bool writable)
         {
-            _index = XpaIndex.Read(fileName + ".index");
+            string indexFileName = XpaIndex.Find(fileName);
+            if (indexFileName == null)
+                throw new FileNotFoundException("No data file or index.", fileName);
+            _index = XpaIndex.Read(indexFileName);
         }
 
         public long FileSize { get { return Index.FileSize; } }

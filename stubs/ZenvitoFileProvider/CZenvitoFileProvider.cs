@@ -1,7 +1,5 @@
 // Stand-in for the native XPA file provider: the video and audio streams of a data file, by name,
-// read from the companion index (see XpaIndex.cs for the format). The provider is handed the file
-// under a ".xpa" name while its index keeps the file's own name, so where "<file>.index" is missing
-// the index of the same base name ("<base>.<any extension>.index") is read.
+// read from the companion index (see XpaIndex.cs for the format and the lookup).
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
@@ -36,14 +34,9 @@ namespace ZenvitoFileProvider
         {
             if (!File.Exists(fileName))
                 return DSGSReturnCodes.DSR_FILE_NOT_FOUND;
-            string indexFileName = fileName + ".index";
-            if (!File.Exists(indexFileName))
-            {
-                string directory = Path.GetDirectoryName(Path.GetFullPath(fileName));
-                indexFileName = Directory.GetFiles(directory, Path.GetFileNameWithoutExtension(fileName) + ".*.index").FirstOrDefault();
-                if (indexFileName == null)
-                    return DSGSReturnCodes.DSR_INVALID_FILE;
-            }
+            string indexFileName = XpaIndex.Find(fileName);
+            if (indexFileName == null)
+                return DSGSReturnCodes.DSR_INVALID_FILE;
             XpaIndex index;
             try
             {

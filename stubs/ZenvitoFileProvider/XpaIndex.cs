@@ -1,5 +1,5 @@
 // Stand-in for the native readers of the recorder's XPA video files, which can't be had here. The
-// readers take a data file's statistics from its companion "<data file>.index", a plain text file
+// readers take a data file's statistics from its companion "<data file>.index" (see Find), a plain text file
 // of one entry a line ('#' starts a comment):
 //
 //   FileSize <bytes>
@@ -13,6 +13,7 @@ using System;
 using System.Collections.Generic;
 using System.Globalization;
 using System.IO;
+using System.Linq;
 
 namespace ZenvitoFileProvider
 {
@@ -32,6 +33,22 @@ namespace ZenvitoFileProvider
         public long MaximumSampleTime;
         public uint TotalSamples;
         public readonly List<Stream> Streams = new List<Stream>();
+
+        /// <summary>
+        /// The index of a data file: "<file>.index", else (a file renamed after its index was
+        /// written, such as clip.tmp to clip.xpa) the index of the same base name
+        /// ("<base>.<any extension>.index"); null when the data file or its index is missing.
+        /// </summary>
+        public static string Find(string fileName)
+        {
+            if (!File.Exists(fileName))
+                return null;
+            string indexFileName = fileName + ".index";
+            if (File.Exists(indexFileName))
+                return indexFileName;
+            string directory = Path.GetDirectoryName(Path.GetFullPath(fileName));
+            return Directory.GetFiles(directory, Path.GetFileNameWithoutExtension(fileName) + ".*.index").FirstOrDefault();
+        }
 
         public static XpaIndex Read(string indexFileName)
         {

@@ -83,6 +83,10 @@ namespace Suite.Tests
             var empty = Assert.Throws<EmtpyDataFileArchiveStorageException>(() => missingIndex.Analyze());
             Assert.Equal("The Archive Data is empty", empty.Message);
 
+            File.WriteAllText(Path.Combine(_dir, "ghost.dat.index"), TwoStreams);
+            var indexOnly = new ArchiveDataFile(_dir, "ghost.dat", Settings());
+            Assert.Throws<EmtpyDataFileArchiveStorageException>(() => indexOnly.Analyze());
+
             var noTimes = DataFile("d.xpa", "MinimumSampleTime 0\nMaximumSampleTime 0\nStream video 1 0 0 Front\n");
             var invalid = Assert.Throws<InvalidDataFileArchiveStorageException>(() => noTimes.Analyze());
             Assert.Equal("The Archive Data is invalid", invalid.Message);
@@ -94,8 +98,10 @@ namespace Suite.Tests
         [Fact]
         public void ChangeExtension_MovesTheFile()
         {
-            var file = DataFile("f.tmp", null);
+            var file = DataFile("f.tmp", TwoStreams);
             file.ChangeExtension(".xpa");
+            file.Analyze();
+            Assert.Equal(2048, file.Size);
 
             Assert.Equal("f.xpa", file.RelativePath);
             Assert.True(File.Exists(Path.Combine(_dir, "f.xpa")));
