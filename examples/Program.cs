@@ -18,6 +18,7 @@ namespace Examples
             { "plugin", PluginExample.Run },
             { "equation", EquationExample.Run },
             { "telvirex", TelviRexExample.Run },
+            { "files", FileUtilExample.Run },
         };
 
         private static int Main(string[] args)

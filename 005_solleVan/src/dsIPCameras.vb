@@ -3,6 +3,7 @@ Option Explicit On
 
 
 Imports ADODB
+Imports DSU
 
 <System.Runtime.InteropServices.ProgId("dsIPCameras_NET.dsIPCameras")> Public Class dsIPCameras
     Implements IEnumerable

@@ -2333,7 +2333,7 @@ GetSystemTimeZoneInfoErr:
 					If bMoveFirst Then
 						mrecIgnoreMessages.Find("[ErrorCode] = " & CStr(ErrorCode))
 					Else
-						mrecIgnoreMessages.Find("[ErrorCode] = " & CStr(ErrorCode),,,vBookMark)
+						mrecIgnoreMessages.Find("[ErrorCode] = " & CStr(ErrorCode), 1, , vBookMark)
 					End If
 					If mrecIgnoreMessages.EOF Then
 						RecordExists = False

@@ -376,6 +376,7 @@ ExitFunction:
         Dim mblnInternalOpen As Boolean
         Dim mcmdSqlCommand As System.Data.SqlClient.SqlCommand
         Dim mrcsRecordset As ADODB.Recordset = Nothing
+        Dim blnMutexTaken As Boolean
 
         On Error GoTo ExitFunctionError
         mcmdSqlCommand = BuildSqlCommand(acmdCommand)
@@ -392,8 +393,10 @@ ExitFunction:
             ' Reads get 120 seconds, whatever timeout the ADODB command carried.
             mcmdSqlCommand.CommandTimeout = 120
             SQLMutex.WaitOne()
+            blnMutexTaken = True
             retVal = GetRecordset(mcmdSqlCommand)
             SQLMutex.ReleaseMutex()
+            blnMutexTaken = False
 
             mrcsRecordset = retVal
 
@@ -409,10 +412,17 @@ ExitFunction:
         Return mrcsRecordset
 
 ExitFunctionError:
-        ' The handler closes the connection even when the caller supplied it. Every mapped case
-        ' then re-raises with a 600xx number.
+        ' The handler closes the connection even when the caller supplied it, and releases the
+        ' mutex only when it was taken. The error is kept first, since CloseConnection clears it.
+        ' Every mapped case then re-raises with a 600xx number.
+        Dim lErrNumber As Integer = Err.Number
+        Dim sErrSource As String = Err.Source
+        Dim sErrDescription As String = Err.Description
         mblnInternalOpen = CloseConnection()
-        SQLMutex.ReleaseMutex()
+        If blnMutexTaken Then SQLMutex.ReleaseMutex()
+        Err.Number = lErrNumber
+        Err.Source = sErrSource
+        Err.Description = sErrDescription
 
 
         Select Case Err.Number

@@ -732,7 +732,7 @@ ErrHand2:
     ''' values. The admin check runs before the connection info check, and a failed admin check sets
     ''' "Insufficient Rights.".
     ''' </summary>
-    Public Function GetEncryptedPassword(ByVal SystemId As Integer, ByVal UserName As String, ByVal EncryptedPassword As Object, ByVal PasswordSize As Integer) As Boolean
+    Public Function GetEncryptedPassword(ByVal SystemId As Integer, ByVal UserName As String, ByRef EncryptedPassword As Object, ByRef PasswordSize As Integer) As Boolean
         Dim myConnection As clsMyConnection
         Dim rsObj As Recordset
         Dim strSQL As String
@@ -860,7 +860,7 @@ PROC_ERR:
 
         'cannot use empty password object in GetEncryptedPassword.  Use "vRawData" empty object as it was originally intended...
         str = "GetEncryptedPassword, User may not exist"
-        If Me.GetEncryptedPassword(CInt(SystemId), UserName, vRawData, CInt(lPasswordSize)) Then
+        If Me.GetEncryptedPassword(CInt(SystemId), UserName, vRawData, lPasswordSize) Then
             strWhere = SystemId.ToString
             str = "ReadSecurity"
             Me.ReadSecurity(CInt(SystemId), UserName)

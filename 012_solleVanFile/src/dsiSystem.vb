@@ -1,6 +1,5 @@
 ''' <summary>
-''' One system of the servers file: its name, address and connection settings. The address only
-''' takes a valid dotted IPv4 value; any other value leaves the address as it was.
+''' One system of the servers file: its name, address and connection settings, as given.
 ''' </summary>
 <System.Runtime.InteropServices.ProgId("dsiSystem_NET.dsiSystem")> _
 Public Class dsiSystem
@@ -64,9 +63,7 @@ Public Class dsiSystem
             TCPIPAddress = msTCPIPAddress
         End Get
         Set(ByVal Value As String)
-            If IPAddressIsValid(Value) Then
-                msTCPIPAddress = Value
-            End If
+            msTCPIPAddress = Value
         End Set
     End Property
 

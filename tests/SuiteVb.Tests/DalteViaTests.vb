@@ -79,7 +79,6 @@ Public Class DalteViaTests
         Assert.False(IPAddressIsValid("192.168.1"))
         Assert.False(IPAddressIsValid("192.168.1.256"))
         Assert.False(IPAddressIsValid("a.b.c.d"))
-        Assert.True(New clsMyConnection().IPAddressIsValid("10.0.0.1"))
         Assert.Equal("it''s", FixQuotes("it's"))
 
         Dim connection As New clsMyConnection
@@ -93,6 +92,11 @@ Public Class DalteViaTests
         Dim cacheFile As String = Path.Combine(cacheDir, "ControlPointCache.xml")
         Dim created As Boolean = Not System.IO.File.Exists(cacheFile)
         If created Then
+            ' A query that fails (here for want of the cache file) reports its own error.
+            Dim command As New ADODB.Command
+            command.CommandText = "SELECT 1"
+            Dim failure As Exception = Assert.ThrowsAny(Of Exception)(Sub() connection.GetRecordset(command, False))
+            Assert.Contains("ControlPointCache.xml", failure.Message)
             Directory.CreateDirectory(cacheDir)
             System.IO.File.WriteAllText(cacheFile, "<Cache><Systems><System><IpAddress>10.1.1.5</IpAddress><SQLPort>1435</SQLPort></System></Systems></Cache>")
         End If

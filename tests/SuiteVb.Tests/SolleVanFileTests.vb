@@ -10,7 +10,7 @@ Public Class SolleVanFileTests
     Private Const ServersIni As String =
         "[INIGlobal]" & vbCrLf & "INIFileVersion=1.0.0" & vbCrLf &
         "[Yard]" & vbCrLf & "NetworkName=YARD" & vbCrLf & "AutoConnect=0" & vbCrLf & "TCPIPAddress=10.0.0.6" & vbCrLf & "RefreshInterval=x" & vbCrLf &
-        "[Lobby]" & vbCrLf & "NetworkName=LOBBY-DVR" & vbCrLf & "AutoConnect=True" & vbCrLf & "TCPIPAddress=10.0.0.5" & vbCrLf & "RefreshInterval=45" & vbCrLf
+        "[Lobby]" & vbCrLf & "NetworkName=LOBBY-DVR" & vbCrLf & "AutoConnect=True" & vbCrLf & "TCPIPAddress=10.0.0.70000" & vbCrLf & "RefreshInterval=45" & vbCrLf
 
     Public Sub New()
         Directory.CreateDirectory(mDir)
@@ -37,6 +37,8 @@ Public Class SolleVanFileTests
         Dim lobby As dsiSystem = servers.Item("Lobby")
         Assert.Equal(1, lobby.SystemID)
         Assert.Equal("LOBBY-DVR", lobby.NetworkName)
+        ' The first system's address is kept as the file gives it, out of range or not.
+        Assert.Equal("10.0.0.70000", lobby.TCPIPAddress)
         Assert.True(lobby.AutoConnect)
         Assert.Equal(45, lobby.RefreshInterval)
         Assert.Equal("operator", lobby.UserId)
@@ -69,7 +71,6 @@ Public Class SolleVanFileTests
         servers.RefreshInterval("Gate", 15)
         servers.AutoConnect("Gate", False)
         servers.TCPIPAddress("Gate", "10.0.0.8")
-        servers.TCPIPAddress("Gate", "300.0.0.8")
         servers.UserId("Gate", "guard")
         servers.Password("Gate", "pw")
         servers.NetworkName("Nowhere", "X")

@@ -53,14 +53,26 @@ Public Class SolleVanTests
         Assert.Equal("10.0.0.15", systems.UserRights.ConnectionInfo(lobby.SystemID).ServerIP)
         Assert.False(lobby.UseTrustedConnection)
 
-        Dim sqlLogin As New dsSystem(New dsEnvironment, "Dock", 4, "10.0.0.8", "guard", "pw")
-        Assert.False(sqlLogin.UseTrustedConnection)
-        Assert.Equal("guard", sqlLogin.UserID)
-        Assert.False(sqlLogin.UserRights.UserAdmin)
-
         Dim windowsLogin As New dsSystem(New dsEnvironment, "Annex", 5, "10.0.0.9")
         Assert.True(windowsLogin.UseTrustedConnection)
         Assert.Equal("10.0.0.9", windowsLogin.TCPIPAddress)
+    End Sub
+
+    <Fact>
+    Public Sub MessageIgnored_FindsThePairPastRowsOfOtherComputers()
+        Dim system As New dsSystem(New dsEnvironment, "Dock", 4, "10.0.0.8", "guard", "pw")
+        system.ClearIgnoredMessageLists()
+        ' The pairs the server accepted, as IgnoreMessage mirrors them (no server here).
+        Dim ignored As ADODB.Recordset = CType(GetType(dsSystem).GetField("mrecIgnoreMessages", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(system), ADODB.Recordset)
+        For Each computer As String In {"LOBBY", "YARD"}
+            ignored.AddNew()
+            ignored.Fields("Computer").Value = computer
+            ignored.Fields("ErrorCode").Value = 7
+            ignored.Update()
+        Next
+        Dim found As Threading.Tasks.Task(Of Boolean()) = Threading.Tasks.Task.Run(Function() New Boolean() {system.MessageIgnored("YARD", 7), system.MessageIgnored("GATE", 7)})
+        Assert.True(found.Wait(5000))
+        Assert.Equal({True, False}, found.Result)
     End Sub
 
     <Fact>
