@@ -27,6 +27,9 @@ namespace Examples
 
         private static int Show(string credentials)
         {
+            // The recorder stand-in keeps its cameras in memory: set up the one at this address, with
+            // the login the credentials hold, and give it a camera.
+            SystemFactory.SetUpRecorder("127.0.0.1", 18772, "admin", "admin").Cameras.Add(new RecorderCamera(1, "Lobby", new PTZControl()));
             var application = new System.Windows.Application();
             var catalog = new AssemblyCatalog(typeof(Dranetia.AccessXpertVideoIntegration.Common.Plugin).Assembly);
             using (var container = new CompositionContainer(catalog))
@@ -36,11 +39,6 @@ namespace Examples
                 plugin.SetUserCredentials(credentials);
                 var host = new WindowsFormsHost();
                 plugin.ShowVideoPlayer(host);
-
-                // The recorder stand-in keeps its cameras in memory: give the one at this address a camera.
-                var system = SystemFactory.FindOrCreateSystem<IDVRSystem>("127.0.0.1", 18772, "admin", "admin");
-                system.Open();
-                system.Recorders.FindByIPAddress("127.0.0.1").Cameras.Add(new RecorderCamera(1, "Lobby", new PTZControl()));
 
                 var cameras = plugin.ImportCamerasAsync()?.Result;
                 if (cameras == null || cameras.Length == 0)

@@ -19,6 +19,7 @@ namespace Examples
             { "equation", EquationExample.Run },
             { "telvirex", TelviRexExample.Run },
             { "files", FileUtilExample.Run },
+            { "keyboard", KeyboardExample.Run },
         };
 
         private static int Main(string[] args)

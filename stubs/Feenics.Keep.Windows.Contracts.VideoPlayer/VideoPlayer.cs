@@ -23,6 +23,11 @@ namespace Feenics.Keep.Windows.Contracts.VideoPlayer
         DownLeft,
         Left,
         UpLeft,
+        // The same directions as the VideoXpert control spells them.
+        LeftUp = UpLeft,
+        LeftDown = DownLeft,
+        RightUp = UpRight,
+        RightDown = DownRight,
     }
 
     public enum ZoomType
@@ -30,6 +35,10 @@ namespace Feenics.Keep.Windows.Contracts.VideoPlayer
         Stop,
         In,
         Out,
+        // The same as the VideoXpert control spells them.
+        ZoomStop = Stop,
+        ZoomIn = In,
+        ZoomOut = Out,
     }
 
     /// <summary>A camera as the host stores it: its id, name and the plug-in's own metadata.</summary>

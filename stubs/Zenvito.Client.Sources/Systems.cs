@@ -1,7 +1,8 @@
 // Stand-in for the client SDK's systems: the recorders (DVR) and transactional-data servers that
 // the client connects to. Those are servers that are not here: SystemFactory finds only the
-// systems that FindOrCreateSystem made, and such a DVR system is one recorder kept in memory,
-// whose cameras are added to its list and render nothing.
+// systems that FindOrCreateSystem made, and a DVR system connects only to a recorder kept in
+// memory that SetUpRecorder set up (by whoever plays it), with its login; that recorder's cameras
+// are added to its list and render nothing.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -61,17 +62,23 @@ namespace Zenvito.Client.Sources
         }
     }
 
-    /// <summary>A DVR system of one in-memory recorder; opening it connects to that recorder.</summary>
+    /// <summary>
+    /// A DVR system: opening it connects to the recorder set up at its address and port when the
+    /// login is that recorder's; otherwise its state says Unreachable or Passworded.
+    /// </summary>
     public class DVRSystem : IDVRSystem, IZenvitoSystem
     {
-        private readonly DVRRecorder _recorder;
-
         public DVRSystem(string ipAddress, int port, string userName, string password)
         {
-            _recorder = new DVRRecorder(ipAddress, port, userName);
+            IPAddress = ipAddress;
+            Port = port;
+            UserName = userName;
             Password = password;
         }
 
+        internal string IPAddress { get; }
+        internal int Port { get; }
+        internal string UserName { get; }
         public SystemType SystemType { get { return SystemType.DS; } }
         public bool IsConnected { get { return ConnectionStatus == ConnectionState.Connected; } }
         public string Password { get; }
@@ -79,19 +86,31 @@ namespace Zenvito.Client.Sources
         public UserRights UserRights { get; } = new UserRights();
         public ConnectionState ConnectionStatus { get; private set; }
         public RecorderCollection Recorders { get; } = new RecorderCollection();
-        internal DVRRecorder Recorder { get { return _recorder; } }
 
         public void Open()
         {
-            _recorder.IsConnected = true;
-            if (!Recorders.Contains(_recorder))
-                Recorders.Add(_recorder);
+            string password;
+            var recorder = SystemFactory.FindRecorder(IPAddress, Port, out password);
+            if (recorder == null)
+            {
+                ConnectionStatus = ConnectionState.Unreachable;
+                return;
+            }
+            if (recorder.Username != UserName || password != Password)
+            {
+                ConnectionStatus = ConnectionState.Passworded;
+                return;
+            }
+            recorder.IsConnected = true;
+            if (!Recorders.Contains(recorder))
+                Recorders.Add(recorder);
             ConnectionStatus = ConnectionState.Connected;
         }
 
         public void Close()
         {
-            _recorder.IsConnected = false;
+            foreach (var recorder in Recorders)
+                recorder.Close();
             Recorders.Clear();
             ConnectionStatus = ConnectionState.Disconnected;
         }
@@ -100,13 +119,40 @@ namespace Zenvito.Client.Sources
     public static class SystemFactory
     {
         private static readonly List<DVRSystem> _systems = new List<DVRSystem>();
+        private static readonly Dictionary<DVRRecorder, string> _recorders = new Dictionary<DVRRecorder, string>();
 
-        /// <summary>The system at that address made before for that user, or a new one.</summary>
+        /// <summary>
+        /// Stand-in only, for whoever plays the recorder (the tests, the example): the recorder
+        /// that answers at that address and port, with the login it takes; it starts with no
+        /// cameras.
+        /// </summary>
+        public static DVRRecorder SetUpRecorder(string ipAddress, int port, string userName, string password)
+        {
+            lock (_recorders)
+            {
+                string kept;
+                var recorder = FindRecorder(ipAddress, port, out kept) ?? new DVRRecorder(ipAddress, port, userName);
+                _recorders[recorder] = password;
+                return recorder;
+            }
+        }
+
+        internal static DVRRecorder FindRecorder(string ipAddress, int port, out string password)
+        {
+            lock (_recorders)
+            {
+                var recorder = _recorders.Keys.FirstOrDefault(r => r.IPAddress == ipAddress && r.Port == port);
+                password = recorder == null ? null : _recorders[recorder];
+                return recorder;
+            }
+        }
+
+        /// <summary>The system at that address made before for that login, or a new one.</summary>
         public static T FindOrCreateSystem<T>(string ipAddress, int port, string userName, string password) where T : class
         {
             lock (_systems)
             {
-                var system = FindSystem<DVRSystem>(ipAddress, port, userName);
+                var system = _systems.FirstOrDefault(s => s.IPAddress == ipAddress && s.Port == port && s.UserName == userName && s.Password == password);
                 if (system == null)
                 {
                     system = new DVRSystem(ipAddress, port, userName, password);
@@ -126,8 +172,8 @@ namespace Zenvito.Client.Sources
         {
             lock (_systems)
             {
-                return _systems.FirstOrDefault(system => system.Recorder.IPAddress == ipAddress && system.Recorder.Port == port
-                    && (userName == null || system.Recorder.Username == userName)) as T;
+                return _systems.FirstOrDefault(system => system.IPAddress == ipAddress && system.Port == port
+                    && (userName == null || system.UserName == userName)) as T;
             }
         }
     }

@@ -42,9 +42,8 @@ namespace Suite.Tests
             ApplicationTimeFormat.SelectedTimeFormat = ClientTimeFormat.ClientLocalTime;
             Assert.Equal(1, changes);
 
-            var system = SystemFactory.FindOrCreateSystem<IDVRSystem>("127.0.0.1", 18772, "admin", "secret");
-            system.Open();
-            var recorder = (DVRRecorder)system.Recorders.FindByIPAddress("127.0.0.1");
+            var recorder = SystemFactory.SetUpRecorder("127.0.0.1", 18772, "admin", "secret");
+            SystemFactory.FindOrCreateSystem<IDVRSystem>("127.0.0.1", 18772, "admin", "secret").Open();
             recorder.RecorderLocalTimeBias = TimeSpan.FromHours(-5);
             DateTime noon = DateTime.UtcNow.Date.AddHours(12);
             DateTime server = ApplicationTimeFormat.ConvertTime(recorder, noon, ClientTimeFormat.GMTTime, ClientTimeFormat.ServerLocalTime);

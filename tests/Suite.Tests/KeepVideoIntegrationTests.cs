@@ -53,15 +53,15 @@ namespace Suite.Tests
         [Fact]
         public async System.Threading.Tasks.Task DigitalSentry_ConnectsAndImportsTheRecordersCameras()
         {
-            var system = SystemFactory.FindOrCreateSystem<IDVRSystem>("127.0.0.1", 18600, "operator", "secret");
-            system.Open();
-            var recorder = system.Recorders.FindByIPAddress("127.0.0.1");
+            var recorder = SystemFactory.SetUpRecorder("127.0.0.1", 18600, "operator", "secret");
             recorder.Cameras.Add(new RecorderCamera(1, "Lobby", new PTZControl()));
             recorder.Cameras.Add(new RecorderCamera(2, "Dock"));
 
             // The host gets its view only after the awaits: a WinForms control would take over this
             // thread's synchronization context, and nothing pumps it here.
             var host = new WindowsFormsHost();
+            Assert.Throws<ArgumentException>(() => new DigitalSentryControl("127.0.0.1", "operator", "wrong", 18600, host, "Site1"));
+            Assert.Throws<ArgumentException>(() => new DigitalSentryControl("127.0.0.1", "operator", "secret", 18609, host, "Site1"));
             using (var control = new DigitalSentryControl("127.0.0.1", "operator", "secret", 18600, host, "Site1"))
             {
                 var cameras = await control.ImportCamerasAsync();
@@ -83,10 +83,8 @@ namespace Suite.Tests
         [Fact]
         public void DigitalSentry_PlaysLiveAndRecordedVideoAndMovesThePTZHead()
         {
-            var system = SystemFactory.FindOrCreateSystem<IDVRSystem>("127.0.0.1", 18601, "operator", "secret");
-            system.Open();
             var ptz = new PTZControl();
-            system.Recorders.FindByIPAddress("127.0.0.1").Cameras.Add(new RecorderCamera(1, "Lobby", ptz));
+            SystemFactory.SetUpRecorder("127.0.0.1", 18601, "operator", "secret").Cameras.Add(new RecorderCamera(1, "Lobby", ptz));
             var host = new WindowsFormsHost { Child = new VideoViewForm() };
             // Searches complete on the UI thread's message loop, as in the host; DoEvents pumps it.
             var context = SynchronizationContext.Current;

@@ -36,6 +36,10 @@ namespace Dranetia.Keep.VideoIntegration.VideoXpert
             SDK.VXSystem system, bool successful, int progress)
         {
             _progress.Value = Math.Max(0, Math.Min(100, progress));
+            // The handle exists before the task starts, so that its BeginInvoke calls reach the
+            // window even when the export has already ended.
+            if (!IsHandleCreated)
+                CreateHandle();
             Task.Run(async () =>
             {
                 try

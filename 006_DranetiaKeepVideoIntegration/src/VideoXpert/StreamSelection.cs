@@ -12,7 +12,7 @@ namespace Dranetia.Keep.VideoIntegration.VideoXpert
     /// </summary>
     public class StreamSelection : MetroForm
     {
-        private readonly ListBox _streams = new ListBox { Dock = DockStyle.Fill };
+        private readonly ListBox _streams = new ListBox { Dock = DockStyle.Fill, FormattingEnabled = true };
 
         public StreamSelection(List<SDK.DataInterface> dataInterfaces)
         {

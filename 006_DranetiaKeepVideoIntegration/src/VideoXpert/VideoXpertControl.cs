@@ -949,7 +949,7 @@ namespace Dranetia.Keep.VideoIntegration.VideoXpert
             {
                 switch (type)
                 {
-                    case PanTiltType.UpLeft:
+                    case PanTiltType.LeftUp:
                         // Sign convention: negative pan moves left and positive tilt moves up.
                         // Zero on one axis keeps that axis still.
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(-_ptzSpeed, _ptzSpeed, SDK.PtzController.ZoomDirections.Unknown);
@@ -957,16 +957,16 @@ namespace Dranetia.Keep.VideoIntegration.VideoXpert
                     case PanTiltType.Left:
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(-_ptzSpeed, _defaultPtzSpeed, SDK.PtzController.ZoomDirections.Unknown);
                         break;
-                    case PanTiltType.DownLeft:
+                    case PanTiltType.LeftDown:
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(-_ptzSpeed, -_ptzSpeed, SDK.PtzController.ZoomDirections.Unknown);
                         break;
-                    case PanTiltType.UpRight:
+                    case PanTiltType.RightUp:
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(_ptzSpeed, _ptzSpeed, SDK.PtzController.ZoomDirections.Unknown);
                         break;
                     case PanTiltType.Right:
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(_ptzSpeed, _defaultPtzSpeed, SDK.PtzController.ZoomDirections.Unknown);
                         break;
-                    case PanTiltType.DownRight:
+                    case PanTiltType.RightDown:
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(_ptzSpeed, -_ptzSpeed, SDK.PtzController.ZoomDirections.Unknown);
                         break;
                     case PanTiltType.Down:
@@ -1193,15 +1193,15 @@ namespace Dranetia.Keep.VideoIntegration.VideoXpert
                 AppLogger.Info("Valid PTZ controller. Zoom type : " + zoom);
                 switch (zoom)
                 {
-                    case ZoomType.In:
+                    case ZoomType.ZoomIn:
                         // Pan and tilt are zero, so only the zoom direction changes.
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(0, 0, SDK.PtzController.ZoomDirections.ZoomIn);
                         break;
-                    case ZoomType.Out:
+                    case ZoomType.ZoomOut:
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(0, 0, SDK.PtzController.ZoomDirections.ZoomOut);
                         break;
-                    case ZoomType.Stop:
-                        // ZoomType.Stop maps to the SDK direction None.
+                    case ZoomType.ZoomStop:
+                        // ZoomType.ZoomStop maps to the SDK direction None.
                         _mediaControl.CurrentDataSource.PTZController.ContinuousMove(0, 0, SDK.PtzController.ZoomDirections.None);
                         break;
                     default:

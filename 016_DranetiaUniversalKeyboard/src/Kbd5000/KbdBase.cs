@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Threading;
@@ -10,11 +11,15 @@ namespace Dranetia.UniversalKeyboard.Kbd5000
     /// One unit of the control keyboard (keypad, joystick or shuttle), opened as a HID device. A
     /// background reader compares each input report with the one before it: a byte that turns
     /// non-zero is a key push and one that turns zero a key release, and any change on the joystick
-    /// unit is a joystick move. A failed read means the unit was unplugged.
+    /// unit is a joystick move; each is raised with a KbdEventArgs. A failed read means the unit was
+    /// unplugged. A unit is opened once: finding it again while it is open gives the same object.
     /// </summary>
     internal class KbdBase
     {
         private const int JOYSTICK_PRODUCT_ID = 528;
+
+        /// <summary>The units that are open, by vendor and product ID.</summary>
+        private static readonly Dictionary<Tuple<int, int>, KbdBase> OpenUnits = new Dictionary<Tuple<int, int>, KbdBase>();
 
         private readonly HidDevice _device;
         private readonly HidStream _stream;
@@ -44,11 +49,18 @@ namespace Dranetia.UniversalKeyboard.Kbd5000
         /// </summary>
         public static KbdBase FindSpecifiedDevice(int vendorId, int productId)
         {
-            foreach (var device in DeviceList.Local.GetHidDevices(vendorId, productId))
+            var key = Tuple.Create(vendorId, productId);
+            lock (OpenUnits)
             {
-                HidStream stream;
-                if (device.TryOpen(out stream))
-                    return new KbdBase(device, stream);
+                KbdBase unit;
+                if (OpenUnits.TryGetValue(key, out unit))
+                    return unit;
+                foreach (var device in DeviceList.Local.GetHidDevices(vendorId, productId))
+                {
+                    HidStream stream;
+                    if (device.TryOpen(out stream))
+                        return OpenUnits[key] = new KbdBase(device, stream);
+                }
             }
             return null;
         }
@@ -76,7 +88,7 @@ namespace Dranetia.UniversalKeyboard.Kbd5000
                     if (_device.ProductID == JOYSTICK_PRODUCT_ID)
                     {
                         if (!report.Take(count).SequenceEqual(previous.Take(count)))
-                            Raise(JoystickMove);
+                            Raise(JoystickMove, new KbdEventArgs(_device.ProductID, 0, 0, report.Skip(1).Take(count - 1).ToArray()));
                     }
                     else
                     {
@@ -84,9 +96,9 @@ namespace Dranetia.UniversalKeyboard.Kbd5000
                         for (int i = 1; i < count; i++)
                         {
                             if (previous[i] == 0 && report[i] != 0)
-                                Raise(KeyPush);
+                                Raise(KeyPush, new KbdEventArgs(_device.ProductID, i, report[i], null));
                             else if (previous[i] != 0 && report[i] == 0)
-                                Raise(KeyRelease);
+                                Raise(KeyRelease, new KbdEventArgs(_device.ProductID, i, previous[i], null));
                         }
                     }
                     Array.Copy(report, previous, count);
@@ -95,18 +107,25 @@ namespace Dranetia.UniversalKeyboard.Kbd5000
             catch (IOException)
             {
                 _stream.Dispose();
-                Raise(KeyboardRemoved);
+                Removed();
             }
             catch (ObjectDisposedException)
             {
-                Raise(KeyboardRemoved);
+                Removed();
             }
         }
 
-        private void Raise(EventHandler handler)
+        private void Removed()
+        {
+            lock (OpenUnits)
+                OpenUnits.Remove(Tuple.Create(_device.VendorID, _device.ProductID));
+            Raise(KeyboardRemoved, EventArgs.Empty);
+        }
+
+        private void Raise(EventHandler handler, EventArgs args)
         {
             if (handler != null)
-                handler(this, EventArgs.Empty);
+                handler(this, args);
         }
     }
 }
