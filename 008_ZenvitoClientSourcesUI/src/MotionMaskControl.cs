@@ -226,9 +226,7 @@ namespace Zenvito.Client.Sources.UI
         /// <param name="e">The <see cref="MouseEventArgs"/> instance containing the event data.</param>
         void RenderTarget_MouseDown(object sender, MouseEventArgs e)
         {
-            // This location is offset by the video rectangle, while MouseMove passes raw client
-            // coordinates, so the first cell of a stroke can differ from the cells a drag paints.
-            PointF location = new PointF(e.X + _videoRect.X, e.Y + _videoRect.Y);
+            PointF location = new PointF(e.X, e.Y);
             if ((e.Button & MouseButtons.Left) == MouseButtons.Left)
             {
                 if (!Enabled)

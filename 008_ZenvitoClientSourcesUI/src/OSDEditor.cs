@@ -613,7 +613,8 @@ namespace Zenvito.Client.Sources.UI {
 
             _bindingSuspended = true;
 
-            SelectableLabel _currentLabel = sender as SelectableLabel;
+            // From the alignment bar, the position stored again is that of the selected label.
+            SelectableLabel _currentLabel = ( sender == _cntAlignment ? _selectionService.PrimarySelection : sender ) as SelectableLabel;
             if ( _currentLabel != null ) {
                 VideoOverlayItems _item = ( VideoOverlayItems )_currentLabel.Tag;
 

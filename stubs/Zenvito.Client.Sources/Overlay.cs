@@ -153,6 +153,7 @@ namespace Zenvito.Client.Sources
             { VideoOverlayItems.Time, "Time" },
             { VideoOverlayItems.Font, "Text" },
             { VideoOverlayItems.Background, "Background" },
+            { VideoOverlayItems.MotionMask, "Motion mask" },
             { VideoOverlayItems.All, "All" },
         };
 

@@ -229,11 +229,14 @@ namespace Zenvito.Client.Sources
     {
         double Rate { get; }
         TimeSpan CurrentPosition { get; set; }
+        TimeSpan Duration { get; }
         TransportReturnCodes Play();
         TransportReturnCodes Play(double rate);
         TransportReturnCodes Pause();
         TransportReturnCodes PlayFastForward();
         TransportReturnCodes PlayFastReverse();
+        TransportReturnCodes FrameForward();
+        TransportReturnCodes FrameReverse();
     }
 
     public delegate void PlaybackCompleteEventHandler(object sender, EventArgs e);
@@ -270,6 +273,7 @@ namespace Zenvito.Client.Sources
         public string ExportFileName { get; set; }
         public double Rate { get; private set; } = 1;
         public TimeSpan CurrentPosition { get; set; }
+        public TimeSpan Duration { get { return TimeEnd > TimeStart ? TimeEnd - TimeStart : TimeSpan.Zero; } }
         public bool IsRunning { get; private set; }
         public bool IsExporting { get { return false; } }
 
@@ -342,6 +346,17 @@ namespace Zenvito.Client.Sources
         public TransportReturnCodes PlayFastReverse()
         {
             return Play(IsRunning && Rate < 0 ? Math.Max(Rate * 2, -MaxRate) : -2);
+        }
+
+        /// <summary>There are no frames to step through here: a frame step pauses.</summary>
+        public TransportReturnCodes FrameForward()
+        {
+            return Pause();
+        }
+
+        public TransportReturnCodes FrameReverse()
+        {
+            return Pause();
         }
 
         public void Dispose()

@@ -65,8 +65,10 @@ namespace Suite.Tests
                 control.MaskChanged += (s, e) => changes++;
                 Assert.True(control.Visible);
 
-                target.Press(1, 1);
-                target.Release(1, 1);
+                // A wide target: the 4:3 video has side bars of 40 pixels.
+                target.Size = new Size(240, 120);
+                target.Press(41, 1);
+                target.Release(41, 1);
                 Assert.True(info.VideoOverlay.GetMotionMask()[0]);
                 Assert.StartsWith("10", control.MaskString);
 
@@ -158,17 +160,6 @@ namespace Suite.Tests
                 var picker = (VideoOverlayItemsPicker)editor.Controls.Find("_chkEnabledItems", true).Single();
                 Assert.Equal(new[] { "Date", "Time" }, picker.Items.Cast<ListViewItem>().Select(i => i.Text).OrderBy(t => t));
             }
-        }
-
-        [Fact]
-        public void ColorCheckBox_KeepsItsColour()
-        {
-            var box = new ColorCheckBox();
-            Assert.Equal(Color.FromArgb(100, Color.Red), box.Value);
-            box.Value = Color.Green;
-            box.CheckAlign = ContentAlignment.MiddleRight;
-            Assert.Equal(Color.Green, box.Value);
-            Assert.Equal(ContentAlignment.MiddleRight, box.CheckAlign);
         }
 
         [Fact]

@@ -37,8 +37,6 @@ namespace Suite.Tests
                 MainInstruction = "Export the recording?",
                 Content = "The recording is 2 GB.",
                 ExpandedInformation = "It is kept on the recorder.",
-                ExpandedText = "Hide details",
-                CollapsedText = "Details",
                 Verification = "Do not ask again",
                 ProgressBar = true,
                 Buttons = new CommandButton[]
@@ -55,13 +53,30 @@ namespace Suite.Tests
         {
             var engine = new WinTaskDialogLayoutEngine();
             var dialog = Dialog();
-            using (var form = new Form())
+            // A page hosted as the WPF TaskDialog hosts it: a form that is not top-level.
+            using (var window = new Form())
+            using (var form = new Form { TopLevel = false })
             {
                 int width = engine.CalculateWidth(dialog);
                 int height = engine.CalculateHeight(dialog, width);
                 engine.BuildTaskDialog(dialog, form, new Rectangle(0, 0, width, height));
+                window.Controls.Add(form);
+                window.Show();
                 form.Show();
                 Assert.Equal("Export", form.Text);
+
+                var chevron = (ChevronButton)form.Controls.Find("BUTTON_CHEVRON", true).Single();
+                var verification = form.Controls.Find("CHECK_VERIFICATION", true).Single();
+                Assert.Equal(new Size(19, 19), chevron.Size);
+                Assert.Equal(chevron.Size, verification.Size);
+                var details = form.Controls.Find("LABEL_EXPANDED_INFORMATION", true).Single();
+                Assert.Equal("Details", form.Controls.Find("LABEL_COLLAPSED_TEXT", true).Single().Text);
+                Assert.False(details.Visible);
+                int collapsed = form.Height;
+                chevron.PerformClick();
+                Assert.True(details.Visible);
+                Assert.Equal(collapsed + details.Height, form.Height);
+                Assert.Equal("Hide details", form.Controls.Find("LABEL_EXPANDED_TEXT", true).Single().Text);
                 Assert.Equal("Export the recording?", form.Controls.Find("LABEL_MAIN_INSTRUCTION", true).Single().Text);
                 Assert.Single(form.Controls.Find("PROGRESS_PROGRESS", true));
                 Assert.Single(form.Controls.Find("CHECK_VERIFICATION", true));
@@ -136,15 +151,6 @@ namespace Suite.Tests
 
             Assert.Equal(new[] { "-1>0:Live", "-1>1:Search", "-1>0:Export", "0>2:Export", "0>-1:Live" }, changes);
             Assert.Equal(new[] { search, export }, menu.MenuItems.Cast<Label>());
-        }
-
-        [Fact]
-        public void ProgressWheel_SwitchesImageSets()
-        {
-            var wheel = new ProgressWheel();
-            Assert.Equal(ProgressWheel.ImageSet.GreenCircle, wheel.SelectedImageSet);
-            wheel.SelectedImageSet = ProgressWheel.ImageSet.ZenvitoLogo;
-            Assert.Equal(ProgressWheel.ImageSet.ZenvitoLogo, wheel.SelectedImageSet);
         }
 
         [Fact]

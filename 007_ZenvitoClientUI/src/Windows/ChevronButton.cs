@@ -6,17 +6,19 @@ namespace Zenvito.Client.UI.Windows
 
 	/// <summary>
 	/// The expander button of a task dialog: a click toggles Expanded, and the chevron points up
-	/// while expanded and down while collapsed.
+	/// while expanded and down while collapsed. Its size is fixed, whatever size it is given.
 	/// </summary>
 	public class ChevronButton : Button
 	{
+		private static readonly Size FixedSize = new Size(19, 19);
+
 		private bool _expanded;
 
 		public event EventHandler ExpandedChanged;
 
 		public ChevronButton()
 		{
-			Size = new Size(19, 19);
+			Size = FixedSize;
 			FlatStyle = FlatStyle.Flat;
 			FlatAppearance.BorderSize = 0;
 			BackColor = Color.Transparent;
@@ -36,6 +38,11 @@ namespace Zenvito.Client.UI.Windows
 						handler(this, EventArgs.Empty);
 				}
 			}
+		}
+
+		protected override void SetBoundsCore(int x, int y, int width, int height, BoundsSpecified specified)
+		{
+			base.SetBoundsCore(x, y, FixedSize.Width, FixedSize.Height, specified);
 		}
 
 		protected override void OnClick(EventArgs e)

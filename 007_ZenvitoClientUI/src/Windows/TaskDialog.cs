@@ -80,7 +80,12 @@ namespace Zenvito.Client.UI.Windows
 		{
 			WinTaskDialogLayoutEngine.HookButtonClickHandler(form, Button_Click);
 			form.Visible = true;
-			Content = new WindowsFormsHost { Child = form, Width = form.Width, Height = form.Height };
+			var host = new WindowsFormsHost { Child = form, Width = form.Width, Height = form.Height };
+			// The layout engine grows or shrinks the form when the chevron expands or collapses the
+			// details; the host follows the form.
+			foreach (var chevron in form.Controls.Find("BUTTON_CHEVRON", true))
+				((ChevronButton)chevron).ExpandedChanged += (sender, e) => host.Height = form.Height;
+			Content = host;
 		}
 
 		private void Button_Click(object sender, EventArgs e)

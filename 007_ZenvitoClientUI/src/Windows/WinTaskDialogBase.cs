@@ -13,6 +13,8 @@ namespace Zenvito.Client.UI.Windows
 			Buttons = new CommandButton[0];
 			Padding = 8;
 			RelativeToWindow = true;
+			CollapsedText = Properties.Resources.WinTaskDialog_DefaultCollapsedText;
+			ExpandedText = Properties.Resources.WinTaskDialog_DefaultExpandedText;
 		}
 
 		public string WindowTitle { get; set; }

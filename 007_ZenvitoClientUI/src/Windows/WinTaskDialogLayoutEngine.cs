@@ -1363,7 +1363,7 @@ namespace Zenvito.Client.UI.Windows
 			{
 				// The form grows or shrinks by the expanded-info label's height so the revealed
 				// text has room without a new layout pass.
-				Form frm						= chevButton.TopLevelControl as Form;
+				Form frm						= chevButton.FindForm();
 				if (frm != null)
 				{
 					Label label					= FindControl<Label>(frm, KEY_LabelExpandedInformation);
