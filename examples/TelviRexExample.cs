@@ -20,7 +20,7 @@ namespace Examples
                 return 1;
             }
             Console.WriteLine("model: " + new DranetiaConfiguration(host, port, 1).GetModelNumber());
-            foreach (Script script in new ScriptControl(host, port, 1).QueryScripts(new ScriptQuery()).scripts ?? new Script[0])
+            foreach (Script script in new ScriptControl(host, port, 1).QueryScripts(new ScriptQuery()).scripts)
             {
                 if (script.name.StartsWith("PRESET"))
                     Console.WriteLine("preset: " + script.name.Substring("PRESET".Length));

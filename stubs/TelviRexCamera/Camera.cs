@@ -1,14 +1,18 @@
 // Stand-in for a camera and the system manager, devices and a server that are not here: a small
 // SOAP 1.1 responder on 127.0.0.1 that answers, from the state it keeps, the operations of 002's
-// clients that the tests and the example call. It keeps a model number, the camera configuration
-// (as last written), the users with their passwords and PINs, the device state lines, and a PTZ
-// head: velocity, velocity limits and position as last written, the lens values, and the scripts
-// (presets and patterns) recorded, run and deleted; and the video sessions it has opened, with
-// their speed, pause and seek position; and the settings of its streams, whose options it works out
-// from what it can encode (JPEG or H264; sizes and frame rates; quality or bitrate). As the system
-// manager it keeps a registry of devices, lists them by type two to a page, and serves each
-// device's description (its UDN and a control URL that names its channel). Any other operation, a failed login, and a script or
-// session that is not there are answered with a SOAP fault.
+// public clients. It keeps a model number, the users with their passwords and PINs, the device
+// state lines, and for each channel (the <n> of /control/<Service>-<n>) the camera configuration
+// (as last written) and a PTZ head: velocity limits and position (given at start, then as last
+// written), velocity and position limits as last written, the lens values and limits, and the
+// scripts (presets and patterns) recorded, run and deleted; and the video sessions it has opened,
+// with their parameters, speed, pause, frame position and seek time; and the settings of its
+// streams, whose options it works out from what it can encode (JPEG or H264; sizes and frame
+// rates; quality or bitrate). Once it has users, every request but those of UserAndRole (which
+// carry their own password or PIN) must log in with HTTP Basic authentication as one of them. As
+// the system manager it keeps a registry of devices, lists them by type two to a page, and serves
+// each device's description (its UDN and a control URL that names its channel). Any other
+// operation, a failed login, and a script or session that is not there are answered with a SOAP
+// fault; a failed HTTP login with 401.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -29,13 +33,14 @@ namespace TelviRexCamera
         private readonly Dictionary<string, Func<XElement, object[]>> _operations = new Dictionary<string, Func<XElement, object[]>>();
         private readonly Dictionary<string, string[]> _users = new Dictionary<string, string[]>();
         private readonly Dictionary<string, List<XElement>> _streams = new Dictionary<string, List<XElement>>();
-        private readonly Dictionary<string, XElement> _kept = new Dictionary<string, XElement>();
-        private readonly Dictionary<string, uint> _lens = new Dictionary<string, uint>();
+        private readonly Dictionary<int, Head> _heads = new Dictionary<int, Head>();
+        private readonly Dictionary<int, XElement> _cameraConfigs = new Dictionary<int, XElement>();
         private readonly List<Device> _devices = new List<Device>();
         private readonly Dictionary<int, List<Device>> _queries = new Dictionary<int, List<Device>>();
         private const int PageSize = 2;
-        private XElement _cameraConfig = new XElement("cameraConfig");
         private int _logins;
+        private int _asyncIds;
+        private int _channel = 1;
 
         /// <summary>Answers on http://127.0.0.1:port/control/ until disposed.</summary>
         public Camera(int port, string modelNumber)
@@ -44,14 +49,22 @@ namespace TelviRexCamera
             ModelNumber = modelNumber;
             DeviceState = new List<string>();
             _operations["DranetiaConfiguration#GetModelNumber"] = request => new object[] { new XElement("modelNumber", ModelNumber) };
-            _operations["CameraConfiguration#GetConfiguration"] = request => new object[] { new XElement(_cameraConfig) };
+            _operations["CameraConfiguration#GetConfiguration"] = request => new object[] { new XElement(CameraConfig(_channel)) };
             _operations["CameraConfiguration#SetConfiguration"] = request =>
             {
-                _cameraConfig = new XElement(Child(request, "cameraConfig"));
+                _cameraConfigs[_channel] = new XElement(Child(request, "cameraConfig"));
                 return new object[0];
             };
             _operations["UserAndRole#UserLogin"] = UserLogin;
             _operations["UserAndRole#UserPswdSet"] = UserPswdSet;
+            _operations["UserAndRole#UserCreate"] = request =>
+            {
+                string name = (string)Child(Child(request, "user"), "name");
+                if (name == null || _users.ContainsKey(name))
+                    throw new InvalidOperationException("The user " + name + " exists.");
+                AddUser(name, Decode(Child(request, "pswd")), null);
+                return new object[] { new XElement("userDbId", _users.Count) };
+            };
             _operations["DiagnosticReporting#GetPdDiagnostics"] = request => new object[]
             {
                 new XElement("pdDiagnostics", DeviceState.Select(line => new XElement("pdDiag", line)))
@@ -59,33 +72,42 @@ namespace TelviRexCamera
             Keep("PositioningControl", "VelocityLimits", "velocityLimits");
             Keep("PositioningControl", "Velocity", "velocity");
             Keep("PositioningControl", "Position", "position");
+            Keep("PositioningControl", "PositionLimits", "positionLimits");
+            _operations["PositioningControl#ViewObject"] = request =>
+            {
+                HeadOf(_channel).Written["position"] = new XElement("position", Child(request, "position").Elements().Select(e => new XElement(e)));
+                return new object[0];
+            };
             foreach (var value in new[] { "Zoom", "Focus", "Iris", "AutoIris", "AutoFocus", "SetMag", "SetMaxMag" })
             {
                 string name = value;
-                _operations["LensControl#" + name] = request => { _lens[name] = ToNumber(request.Elements().First().Value); return new object[0]; };
+                _operations["LensControl#" + name] = request => { HeadOf(_channel).LensValues[name] = ToNumber(request.Elements().First().Value); return new object[0]; };
             }
-            _operations["LensControl#GetMag"] = request => new object[] { new XElement("magnification", Lens("SetMag")) };
-            _operations["LensControl#GetMaxMag"] = request => new object[] { new XElement("magnification", Lens("SetMaxMag")) };
-            Scripts = new List<string>();
+            _operations["LensControl#GetMag"] = request => new object[] { new XElement("magnification", HeadOf(_channel).Lens("SetMag")) };
+            _operations["LensControl#GetMaxMag"] = request => new object[] { new XElement("magnification", HeadOf(_channel).Lens("SetMaxMag")) };
+            _operations["LensControl#GetMaxOpticalMag"] = request => new object[] { new XElement("magnification", HeadOf(_channel).MaxOpticalMag) };
+            _operations["LensControl#GetMaxDigitalMag"] = request => new object[] { new XElement("magnification", HeadOf(_channel).MaxDigitalMag) };
+            _operations["LensControl#GetMaxAOV"] = request => new object[] { new XElement("angleOfView", HeadOf(_channel).MaxAOV) };
             _operations["ScriptControl#QueryScripts"] = request => new object[]
             {
-                new XElement("scriptList", Scripts.Select(name => new XElement("script", new XElement("name", name))))
+                new XElement("scriptList", HeadOf(_channel).Scripts.Select(name => new XElement("script", new XElement("name", name))))
             };
             _operations["ScriptControl#BeginScript"] = request => new object[0];
             _operations["ScriptControl#EndScript"] = request =>
             {
                 string name = Text(request, "scriptName");
-                if (!Scripts.Contains(name))
-                    Scripts.Add(name);
+                if (!HeadOf(_channel).Scripts.Contains(name))
+                    HeadOf(_channel).Scripts.Add(name);
                 return new object[0];
             };
             _operations["ScriptControl#ExecuteScript"] = request =>
             {
-                Running = Script(request);
-                return new object[] { new XElement("pid", Scripts.IndexOf(Running) + 1) };
+                Head head = HeadOf(_channel);
+                head.Running = Script(request);
+                return new object[] { new XElement("pid", head.Scripts.IndexOf(head.Running) + 1) };
             };
-            _operations["ScriptControl#HaltScript"] = request => { Script(request); Running = null; return new object[0]; };
-            _operations["ScriptControl#DeleteScript"] = request => { Scripts.Remove(Script(request)); return new object[0]; };
+            _operations["ScriptControl#HaltScript"] = request => { Script(request); HeadOf(_channel).Running = null; return new object[0]; };
+            _operations["ScriptControl#DeleteScript"] = request => { HeadOf(_channel).Scripts.Remove(Script(request)); return new object[0]; };
             Sessions = new Dictionary<string, Session>();
             _operations["VideoOutput#Connect"] = request =>
             {
@@ -95,12 +117,19 @@ namespace TelviRexCamera
                     parameters.Add(session = new XElement("streamSession"));
                 string id = "session" + (Sessions.Count + 1);
                 session.SetElementValue("sessionId", id);
-                Sessions[id] = new Session();
-                return new object[] { parameters, new XElement("asyncId", 1) };
+                Sessions[id] = new Session { Parameters = parameters };
+                return new object[] { parameters, AsyncId() };
             };
-            _operations["VideoOutput#Disconnect"] = request => { Sessions.Remove(SessionId(request)); return new object[] { new XElement("asyncId", 1) }; };
+            _operations["VideoOutput#Disconnect"] = request => { Sessions.Remove(SessionId(request)); return new object[] { AsyncId() }; };
+            _operations["VideoOutput#GetActiveSessionIds"] = request => new object[]
+            {
+                new XElement("sessionIds", Sessions.Keys.Select(id => new XElement("session", id)))
+            };
+            _operations["VideoOutput#GetSessionParameters"] = request => new object[] { new XElement(Sessions[SessionId(request)].Parameters) };
             _operations["StreamControl#Play"] = request => Move(request, 1);
             _operations["StreamControl#Reverse"] = request => Move(request, -1);
+            _operations["StreamControl#FrameAdvance"] = request => Step(request, 1);
+            _operations["StreamControl#FrameReverse"] = request => Step(request, -1);
             _operations["StreamControl#Pause"] = request => { Sessions[SessionId(request)].Speed = 0; return new object[0]; };
             _operations["StreamControl#Seek"] = request =>
             {
@@ -114,6 +143,7 @@ namespace TelviRexCamera
                 new XElement("setting", new XElement("name", "resolution"), new XElement("resolutionValue", new XElement("width", 1280), new XElement("height", 720))),
                 SettingElement("framerate", "decimalValue", "30"),
             };
+            _operations["StreamConfiguration#GetStreamCount"] = request => new object[] { new XElement("streamCount", _streams.Count) };
             _operations["StreamConfiguration#GetAllSettings"] = request => new object[]
             {
                 new XElement("streamSettingsList", _streams.Where(stream => stream.Key.StartsWith(Text(request, "streamType") + "/")).Select(stream => StreamSettings(stream.Key, stream.Value)))
@@ -163,17 +193,87 @@ namespace TelviRexCamera
         /// <summary>The lines the device reports as its state.</summary>
         public List<string> DeviceState { get; private set; }
 
-        /// <summary>The camera configuration as last written, without its element name.</summary>
-        public string CameraConfiguration
+        /// <summary>The camera configuration of a channel as last written, without its element name.</summary>
+        public string CameraConfiguration(int channel)
         {
-            get { return string.Concat(_cameraConfig.Nodes()); }
+            return string.Concat(CameraConfig(channel).Nodes());
         }
 
-        /// <summary>A video session: its speed (negative in reverse, 0 when paused) and the time sought.</summary>
+        private XElement CameraConfig(int channel)
+        {
+            XElement config;
+            return _cameraConfigs.TryGetValue(channel, out config) ? config : new XElement("cameraConfig");
+        }
+
+        /// <summary>
+        /// A video session: its parameters, speed (negative in reverse, 0 when paused), frame
+        /// position and the time sought.
+        /// </summary>
         public sealed class Session
         {
+            public XElement Parameters { get; set; }
             public int Speed { get; set; }
+            public int Frame { get; set; }
             public string Position { get; set; }
+        }
+
+        /// <summary>
+        /// The PTZ head of a channel. It starts at rest at position 0, with velocity limits of 0 to
+        /// 14000 (pan) and 0 to 4400 (tilt), a 20 times optical and 12 times digital zoom and a widest
+        /// angle of view of 55 degrees (in hundredths), and no scripts.
+        /// </summary>
+        public sealed class Head
+        {
+            internal readonly Dictionary<string, XElement> Written = new Dictionary<string, XElement>
+            {
+                { "velocityLimits", XElement.Parse("<velocityLimits><rotation><xMin>0</xMin><xMax>14000</xMax><yMin>0</yMin><yMax>4400</yMax></rotation></velocityLimits>") },
+                { "position", XElement.Parse("<position><rotation><x>0</x><y>0</y><z>0</z></rotation></position>") },
+            };
+            internal readonly Dictionary<string, uint> LensValues = new Dictionary<string, uint>();
+
+            public Head()
+            {
+                Scripts = new List<string>();
+                MaxOpticalMag = 20;
+                MaxDigitalMag = 12;
+                MaxAOV = 5500;
+            }
+
+            /// <summary>The scripts the head holds: presets ("PRESETn") and patterns ("PATTERNn").</summary>
+            public List<string> Scripts { get; private set; }
+
+            /// <summary>The script running; null when none.</summary>
+            public string Running { get; internal set; }
+
+            public uint MaxOpticalMag { get; set; }
+            public uint MaxDigitalMag { get; set; }
+            public uint MaxAOV { get; set; }
+
+            /// <summary>An element (velocity, velocityLimits, position …) as the head has it; null when never written.</summary>
+            public XElement Kept(string element)
+            {
+                XElement kept;
+                return Written.TryGetValue(element, out kept) ? kept : null;
+            }
+
+            /// <summary>The last value given to a lens operation (Zoom, Focus, Iris, SetMag …); 1 and 0 for on and off.</summary>
+            public uint Lens(string operation)
+            {
+                uint value;
+                return LensValues.TryGetValue(operation, out value) ? value : 0;
+            }
+        }
+
+        /// <summary>The PTZ head of a channel.</summary>
+        public Head HeadOf(int channel)
+        {
+            lock (_heads)
+            {
+                Head head;
+                if (!_heads.TryGetValue(channel, out head))
+                    _heads[channel] = head = new Head();
+                return head;
+            }
         }
 
         /// <summary>The value of a stream's setting ("video", 1, "encoding"), as text; null when not set.</summary>
@@ -209,29 +309,10 @@ namespace TelviRexCamera
         /// <summary>The open video sessions by id.</summary>
         public Dictionary<string, Session> Sessions { get; private set; }
 
-        /// <summary>The scripts the head holds: presets ("PRESETn") and patterns ("PATTERNn").</summary>
-        public List<string> Scripts { get; private set; }
-
-        /// <summary>The script running; null when none.</summary>
-        public string Running { get; private set; }
-
-        /// <summary>An element (velocity, velocityLimits, position) as last written; null before.</summary>
-        public XElement Kept(string element)
-        {
-            XElement kept;
-            return _kept.TryGetValue(element, out kept) ? kept : null;
-        }
-
-        /// <summary>The last value given to a lens operation (Zoom, Focus, Iris, SetMag …); 1 and 0 for on and off.</summary>
-        public uint Lens(string operation)
-        {
-            uint value;
-            return _lens.TryGetValue(operation, out value) ? value : 0;
-        }
-
         public void AddUser(string name, string password, string pin)
         {
-            _users[name] = new[] { password, pin };
+            lock (_operations)
+                _users[name] = new[] { password, pin };
         }
 
         /// <summary>The PIN a user logs in with now.</summary>
@@ -266,11 +347,11 @@ namespace TelviRexCamera
             return user;
         }
 
-        // Get<Name> answers the element that Set<Name> (or InitializePosition) wrote last.
+        // Get<Name> answers the head's element that Set<Name> (or InitializePosition) wrote last.
         private void Keep(string service, string name, string element)
         {
-            _operations[service + "#Get" + name] = request => new object[] { Kept(element) };
-            Func<XElement, object[]> set = request => { _kept[element] = new XElement(Child(request, element)); return new object[0]; };
+            _operations[service + "#Get" + name] = request => new object[] { HeadOf(_channel).Kept(element) };
+            Func<XElement, object[]> set = request => { HeadOf(_channel).Written[element] = new XElement(Child(request, element)); return new object[0]; };
             _operations[service + "#Set" + name] = set;
             if (name == "Position")
                 _operations[service + "#InitializePosition"] = set;
@@ -348,16 +429,31 @@ namespace TelviRexCamera
             return id;
         }
 
+        private XElement AsyncId()
+        {
+            return new XElement("asyncId", Interlocked.Increment(ref _asyncIds));
+        }
+
         private object[] Move(XElement request, int direction)
         {
-            Sessions[SessionId(request)].Speed = direction * int.Parse(Text(request, "speed"));
-            return new object[] { new XElement("asyncId", 1), new XElement("streamPos", 0) };
+            Session session = Sessions[SessionId(request)];
+            session.Speed = direction * int.Parse(Text(request, "speed"));
+            return new object[] { AsyncId(), new XElement("streamPos", session.Frame) };
+        }
+
+        // A frame step pauses the session and moves it one frame on or back (not before the first).
+        private object[] Step(XElement request, int direction)
+        {
+            Session session = Sessions[SessionId(request)];
+            session.Speed = 0;
+            session.Frame = Math.Max(0, session.Frame + direction);
+            return new object[] { new XElement("streamPos", session.Frame) };
         }
 
         private string Script(XElement request)
         {
             string name = Text(request, "scriptName");
-            if (!Scripts.Contains(name))
+            if (!HeadOf(_channel).Scripts.Contains(name))
                 throw new InvalidOperationException("No script " + name + ".");
             return name;
         }
@@ -415,18 +511,30 @@ namespace TelviRexCamera
             XElement reply;
             int status = 200;
             string action = (context.Request.Headers["SOAPAction"] ?? string.Empty).Trim('"');
+            string key = action.StartsWith(ServiceUrn) ? action.Substring(ServiceUrn.Length) : action;
+            string service = key.Split(':')[0];
+            if (service != "UserAndRole" && !LoggedIn(context.Request.Headers["Authorization"]))
+            {
+                context.Response.AddHeader("WWW-Authenticate", "Basic realm=\"camera\"");
+                Send(context, 401, new byte[0]);
+                return;
+            }
             try
             {
                 XElement request = XDocument.Load(context.Request.InputStream).Root.Element(Soap + "Body").Elements().First();
-                string key = action.StartsWith(ServiceUrn) ? action.Substring(ServiceUrn.Length) : action;
-                string service = key.Split(':')[0];
                 string operation = key.Substring(key.IndexOf('#') + 1);
                 Func<XElement, object[]> answer;
                 if (!_operations.TryGetValue(service + "#" + operation, out answer))
                     throw new NotSupportedException("The device does not offer " + action + ".");
                 object[] content;
                 lock (_operations)
+                {
+                    // The path names the service's channel: /control/<Service>-<n>.
+                    string path = context.Request.Url.Segments.Last();
+                    int channel;
+                    _channel = int.TryParse(path.Substring(path.LastIndexOf('-') + 1), out channel) ? channel : 1;
                     content = answer(request);
+                }
                 reply = new XElement(request.Name.Namespace + (operation + "Response"), new XAttribute(XNamespace.Xmlns + "u", request.Name.NamespaceName), content);
             }
             catch (Exception e)
@@ -436,6 +544,21 @@ namespace TelviRexCamera
             }
             var envelope = new XElement(Soap + "Envelope", new XAttribute(XNamespace.Xmlns + "soap", Soap.NamespaceName), new XElement(Soap + "Body", reply));
             Send(context, status, new UTF8Encoding(false).GetBytes(envelope.ToString(SaveOptions.DisableFormatting)));
+        }
+
+        // With no users every request is let in; else it must log in as one of them (Basic).
+        private bool LoggedIn(string authorization)
+        {
+            lock (_operations)
+            {
+                if (_users.Count == 0)
+                    return true;
+                if (authorization == null || !authorization.StartsWith("Basic "))
+                    return false;
+                string[] login = Encoding.UTF8.GetString(Convert.FromBase64String(authorization.Substring(6))).Split(new[] { ':' }, 2);
+                string[] user;
+                return login.Length == 2 && _users.TryGetValue(login[0], out user) && user[0] == login[1];
+            }
         }
 
         private static void Send(HttpListenerContext context, int status, byte[] body)

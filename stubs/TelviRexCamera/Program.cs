@@ -12,7 +12,7 @@ namespace TelviRexCamera
             using (var camera = new Camera(int.Parse(args[0]), args[1]))
             {
                 for (int i = 2; i < args.Length; i++)
-                    camera.Scripts.Add(args[i]);
+                    camera.HeadOf(1).Scripts.Add(args[i]);
                 Console.WriteLine("camera {0} answering on http://127.0.0.1:{1}/control/", camera.ModelNumber, camera.Port);
                 Thread.Sleep(Timeout.Infinite);
             }

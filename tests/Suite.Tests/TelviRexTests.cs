@@ -66,13 +66,16 @@ namespace Suite.Tests
         {
             using (var camera = new TelviRexCamera.Camera(FreePort(), "IXE20C"))
             {
+                camera.AddUser("admin", "secret", "1234");
                 var connection = new TelviRexBaseConnection("127.0.0.1", 1, camera.Port, "admin", "secret");
                 Assert.True(connection.Connected);
                 Assert.Equal("HIGH", connection.ChangeVideoPair("HIGH", true, null).videoQuality.Value);
-                Assert.Contains("<videoQuality>HIGH</videoQuality><localQuality>1</localQuality>", camera.CameraConfiguration);
+                Assert.Contains("<videoQuality>HIGH</videoQuality><localQuality>1</localQuality>", camera.CameraConfiguration(1));
                 Assert.Equal(1, connection.GetCameraConfiguration().localQuality);
                 Assert.Null(connection.ChangeVideoPair(null, false, null));
                 Assert.False(new TelviRexBaseConnection("", 1, camera.Port, "admin", "secret").Connected);
+                // A wrong password is refused: the configuration can't be read.
+                Assert.Null(new TelviRexBaseConnection("127.0.0.1", 1, camera.Port, "admin", "wrong").GetCameraConfiguration());
             }
         }
 
@@ -81,30 +84,35 @@ namespace Suite.Tests
         {
             using (var camera = new TelviRexCamera.Camera(FreePort(), "IXE20C"))
             {
-                camera.Scripts.AddRange(new[] { "PRESET1", "PATTERN2" });
+                // A fresh head: no scripts, and nothing written to it.
                 var ptz = new TelviRexPTZConnection("127.0.0.1", 1, camera.Port, "admin", "secret");
                 Assert.True(ptz.Connected);
+                var head = camera.HeadOf(1);
 
-                ptz.SetVelocityLimits(new VelocityLimits { rotation = new AxisLimits { xMin = 0, xMinSpecified = true, yMin = 0, yMinSpecified = true, yMax = 50, yMaxSpecified = true } });
                 ptz.SetVelocity(0.5, -2.0);
-                var rotation = camera.Kept("velocity").Element("rotation");
-                // An unreported pan maximum counts as 14000; the tilt is clamped to -100 %.
-                Assert.Equal(new[] { "7000", "-50" }, new[] { (string)rotation.Element("x"), (string)rotation.Element("y") });
+                var rotation = head.Kept("velocity").Element("rotation");
+                // The head's own limits (0 to 14000 and 4400); the tilt is clamped to -100 %.
+                Assert.Equal(new[] { "7000", "-4400" }, new[] { (string)rotation.Element("x"), (string)rotation.Element("y") });
 
+                Assert.Equal(0, ptz.GetPosition().rotation.y);
                 ptz.SetPosition(new Velocity { rotation = new Xyz { x = 10, xSpecified = true, y = 20, ySpecified = true } });
                 Assert.Equal(20, ptz.GetPosition().rotation.y);
                 ptz.Zoom(Zoom.In);
                 ptz.SetMag(3);
-                Assert.Equal(new uint[] { 2, 3 }, new[] { camera.Lens("Zoom"), ptz.GetMag() });
+                Assert.Equal(new uint[] { 2, 3 }, new[] { head.Lens("Zoom"), ptz.GetMag() });
 
+                ptz.SetPreset(1);
                 ptz.SetPreset(3);
                 ptz.CallPreset(3);
-                Assert.Equal("PRESET3", camera.Running);
+                Assert.Equal("PRESET3", head.Running);
+                head.Scripts.Add("PATTERN2");
                 ptz.CallPattern(2, false);
-                Assert.Null(camera.Running);
+                Assert.Null(head.Running);
                 ptz.DeletePreset(1);
-                Assert.Equal(new[] { "PATTERN2", "PRESET3" }, camera.Scripts);
+                Assert.Equal(new[] { "PRESET3", "PATTERN2" }, head.Scripts);
                 Assert.Throws<System.Web.Services.Protocols.SoapException>(() => ptz.CallPreset(1));
+                // Another channel's head has scripts of its own.
+                Assert.Empty(new TelviRex.Services.ScriptControl.ScriptControl("127.0.0.1", camera.Port, 3).QueryScripts(new TelviRex.Services.ScriptControl.ScriptQuery()).scripts);
             }
         }
 
@@ -170,7 +178,7 @@ namespace Suite.Tests
                 Assert.True(users.user_login_pin("admin", "732738") > 0);
 
                 camera.DeviceState.AddRange(new[] { "fan=ok", "temperature=41" });
-                var diagnostics = new DiagnosticReporting("127.0.0.1", camera.Port, 1);
+                var diagnostics = new DiagnosticReporting("127.0.0.1", camera.Port, 1) { Credentials = new System.Net.NetworkCredential("admin", "secret") };
                 diagnostics.GetDeviceState();
                 Assert.Equal(new[] { "fan=ok", "temperature=41" }, diagnostics.Result);
             }

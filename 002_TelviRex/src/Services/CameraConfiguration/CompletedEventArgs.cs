@@ -11,12 +11,5 @@ namespace TelviRex.Services.CameraConfiguration
                 base(exception, cancelled, userState) {
             this.results = results;
         }
-
-        public CameraConfig Result {
-            get {
-                this.RaiseExceptionIfNecessary();
-                return ((CameraConfig)(this.results[0]));
-            }
-        }
     }
 }

@@ -50,13 +50,6 @@ namespace TelviRex.Services.DranetiaConfiguration
                 base(exception, cancelled, userState) {
             this.results = results;
         }
-
-        public string Result {
-            get {
-                this.RaiseExceptionIfNecessary();
-                return ((string)(this.results[0]));
-            }
-        }
     }
 
     [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.312")]

@@ -11,13 +11,6 @@ namespace TelviRex.Services.LensControl
                 base(exception, cancelled, userState) {
             this.results = results;
         }
-
-        public uint Result {
-            get {
-                this.RaiseExceptionIfNecessary();
-                return ((uint)(this.results[0]));
-            }
-        }
     }
 
     [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.312")]
@@ -30,13 +23,6 @@ namespace TelviRex.Services.LensControl
         internal GetMaxAOVCompletedEventArgs(object[] results, System.Exception exception, bool cancelled, object userState) :
                 base(exception, cancelled, userState) {
             this.results = results;
-        }
-
-        public uint Result {
-            get {
-                this.RaiseExceptionIfNecessary();
-                return ((uint)(this.results[0]));
-            }
         }
     }
 
@@ -51,13 +37,6 @@ namespace TelviRex.Services.LensControl
                 base(exception, cancelled, userState) {
             this.results = results;
         }
-
-        public uint Result {
-            get {
-                this.RaiseExceptionIfNecessary();
-                return ((uint)(this.results[0]));
-            }
-        }
     }
 
     [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.312")]
@@ -71,13 +50,6 @@ namespace TelviRex.Services.LensControl
                 base(exception, cancelled, userState) {
             this.results = results;
         }
-
-        public uint Result {
-            get {
-                this.RaiseExceptionIfNecessary();
-                return ((uint)(this.results[0]));
-            }
-        }
     }
 
     [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.312")]
@@ -90,13 +62,6 @@ namespace TelviRex.Services.LensControl
         internal GetMaxOpticalMagCompletedEventArgs(object[] results, System.Exception exception, bool cancelled, object userState) :
                 base(exception, cancelled, userState) {
             this.results = results;
-        }
-
-        public uint Result {
-            get {
-                this.RaiseExceptionIfNecessary();
-                return ((uint)(this.results[0]));
-            }
         }
     }
 }

@@ -38,7 +38,7 @@ namespace TelviRex.Services.PositioningControl {
         public bool zSpecified;
     }
 
-    /// <summary>The limits of the velocity: rotation and translation ranges.</summary>
+    /// <summary>The limits of the velocity: the rotation ranges.</summary>
     [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.312")]
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:schemas-dranetia-com:service:PositioningControl:1")]
@@ -46,9 +46,6 @@ namespace TelviRex.Services.PositioningControl {
 
         [XmlElement(Form=System.Xml.Schema.XmlSchemaForm.Unqualified)]
         public AxisLimits rotation;
-
-        [XmlElement(Form=System.Xml.Schema.XmlSchemaForm.Unqualified)]
-        public AxisLimits translation;
     }
 
     /// <summary>The range of each axis; an axis the device does not report is not specified.</summary>
@@ -60,9 +57,6 @@ namespace TelviRex.Services.PositioningControl {
         [XmlElement(Form=System.Xml.Schema.XmlSchemaForm.Unqualified)]
         public int? xMin;
 
-        [XmlIgnore()]
-        public bool xMinSpecified;
-
         [XmlElement(Form=System.Xml.Schema.XmlSchemaForm.Unqualified)]
         public int? xMax;
 
@@ -71,9 +65,6 @@ namespace TelviRex.Services.PositioningControl {
 
         [XmlElement(Form=System.Xml.Schema.XmlSchemaForm.Unqualified)]
         public int? yMin;
-
-        [XmlIgnore()]
-        public bool yMinSpecified;
 
         [XmlElement(Form=System.Xml.Schema.XmlSchemaForm.Unqualified)]
         public int? yMax;

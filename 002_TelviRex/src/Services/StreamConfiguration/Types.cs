@@ -9,8 +9,8 @@ namespace TelviRex.Services.StreamConfiguration
 	/// <summary>The kinds of stream a StreamID names.</summary>
 	public enum eStreamType
 	{
-		Video,
-		Audio
+		Audio,
+		Video
 	}
 
 	/// <summary>A stream and the settings given for it.</summary>
