@@ -123,15 +123,18 @@ namespace Zenvito.Client.Sources
 
         /// <summary>
         /// Stand-in only, for whoever plays the recorder (the tests, the example): the recorder
-        /// that answers at that address and port, with the login it takes; it starts with no
-        /// cameras.
+        /// that answers at that address and port (in place of any set up there before), with the
+        /// login it takes; it starts with no cameras.
         /// </summary>
         public static DVRRecorder SetUpRecorder(string ipAddress, int port, string userName, string password)
         {
             lock (_recorders)
             {
                 string kept;
-                var recorder = FindRecorder(ipAddress, port, out kept) ?? new DVRRecorder(ipAddress, port, userName);
+                var earlier = FindRecorder(ipAddress, port, out kept);
+                if (earlier != null)
+                    _recorders.Remove(earlier);
+                var recorder = new DVRRecorder(ipAddress, port, userName);
                 _recorders[recorder] = password;
                 return recorder;
             }

@@ -1,6 +1,6 @@
 // Stand-in for the native readers of the recorder's XPA video files, which can't be had here. The
-// readers take a data file's statistics from its companion "<data file>.index" (see Find), a plain text file
-// of one entry a line ('#' starts a comment):
+// readers take a data file's statistics from its companion "<data file>.index" (see Find), a plain
+// text file of one entry a line ('#' starts a comment):
 //
 //   FileSize <bytes>
 //   MinimumSampleTime <time>
