@@ -1,5 +1,6 @@
 ''' <summary>
-''' One system of the servers file: its name, address and connection settings, as given.
+''' One system of the servers file: its name, address and connection settings. The address only
+''' takes a valid dotted IPv4 value; any other value leaves the address as it was.
 ''' </summary>
 <System.Runtime.InteropServices.ProgId("dsiSystem_NET.dsiSystem")> _
 Public Class dsiSystem
@@ -63,7 +64,9 @@ Public Class dsiSystem
             TCPIPAddress = msTCPIPAddress
         End Get
         Set(ByVal Value As String)
-            msTCPIPAddress = Value
+            If IPAddressIsValid(Value) Then
+                msTCPIPAddress = Value
+            End If
         End Set
     End Property
 

@@ -40,6 +40,7 @@ namespace TelviRexCamera
         private const int PageSize = 2;
         private int _logins;
         private int _asyncIds;
+        private int _sessionIds;
         private int _channel = 1;
 
         /// <summary>Answers on http://127.0.0.1:port/control/ until disposed.</summary>
@@ -115,7 +116,7 @@ namespace TelviRexCamera
                 var session = Child(parameters, "streamSession");
                 if (session == null)
                     parameters.Add(session = new XElement("streamSession"));
-                string id = "session" + (Sessions.Count + 1);
+                string id = "session" + Interlocked.Increment(ref _sessionIds);
                 session.SetElementValue("sessionId", id);
                 Sessions[id] = new Session { Parameters = parameters };
                 return new object[] { parameters, AsyncId() };

@@ -9,8 +9,8 @@ Public Class SolleVanFileTests
 
     Private Const ServersIni As String =
         "[INIGlobal]" & vbCrLf & "INIFileVersion=1.0.0" & vbCrLf &
-        "[Yard]" & vbCrLf & "NetworkName=YARD" & vbCrLf & "AutoConnect=0" & vbCrLf & "TCPIPAddress=10.0.0.6" & vbCrLf & "RefreshInterval=x" & vbCrLf &
-        "[Lobby]" & vbCrLf & "NetworkName=LOBBY-DVR" & vbCrLf & "AutoConnect=True" & vbCrLf & "TCPIPAddress=10.0.0.70000" & vbCrLf & "RefreshInterval=45" & vbCrLf
+        "[Yard]" & vbCrLf & "NetworkName=YARD" & vbCrLf & "AutoConnect=0" & vbCrLf & "TCPIPAddress=10.0.0.256" & vbCrLf & "RefreshInterval=x" & vbCrLf &
+        "[Lobby]" & vbCrLf & "NetworkName=LOBBY-DVR" & vbCrLf & "AutoConnect=True" & vbCrLf & "TCPIPAddress=10.0.0.5" & vbCrLf & "RefreshInterval=45" & vbCrLf
 
     Public Sub New()
         Directory.CreateDirectory(mDir)
@@ -37,13 +37,13 @@ Public Class SolleVanFileTests
         Dim lobby As dsiSystem = servers.Item("Lobby")
         Assert.Equal(1, lobby.SystemID)
         Assert.Equal("LOBBY-DVR", lobby.NetworkName)
-        ' The first system's address is kept as the file gives it, out of range or not.
-        Assert.Equal("10.0.0.70000", lobby.TCPIPAddress)
+        Assert.Equal("10.0.0.5", lobby.TCPIPAddress)
         Assert.True(lobby.AutoConnect)
         Assert.Equal(45, lobby.RefreshInterval)
         Assert.Equal("operator", lobby.UserId)
         Assert.Equal("Yard", servers.Item(2).SystemName)
         Assert.Equal(20, servers.Item("Yard").RefreshInterval)
+        Assert.Equal("", servers.Item("Yard").TCPIPAddress)
         Assert.False(servers.Item("Yard").AutoConnect)
 
         Dim names As New List(Of String)
@@ -71,6 +71,7 @@ Public Class SolleVanFileTests
         servers.RefreshInterval("Gate", 15)
         servers.AutoConnect("Gate", False)
         servers.TCPIPAddress("Gate", "10.0.0.8")
+        servers.TCPIPAddress("Gate", "300.0.0.8")
         servers.UserId("Gate", "guard")
         servers.Password("Gate", "pw")
         servers.NetworkName("Nowhere", "X")
@@ -78,6 +79,7 @@ Public Class SolleVanFileTests
         Assert.Equal("15", mIni.GetStringValue(file, "Gate", "RefreshInterval"))
         Assert.Equal("False", mIni.GetStringValue(file, "Gate", "AutoConnect"))
         Assert.Equal("10.0.0.8", mIni.GetStringValue(file, "Gate", "TCPIPAddress"))
+        Assert.Equal("10.0.0.8", servers.Item("Gate").TCPIPAddress)
         Assert.Equal("guard", servers.Item("Gate").UserId)
         Assert.Equal("", mIni.GetStringValue(file, "Gate", "UserId"))
 
