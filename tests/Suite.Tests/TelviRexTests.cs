@@ -229,6 +229,9 @@ namespace Suite.Tests
             Assert.Null(result.FindSettingOption("resolution"));
             Assert.StartsWith("H264; ", result.ToString());
             Assert.EndsWith("15 fps; 2000000 bps; gop = 30; dscp = 0", result.ToString());
+            // A stream that leaves out gop and dscp still reads.
+            result.setting = new[] { new Setting("encoding", "H264"), new Setting("framerate", 15m), new Setting("bitrate", 2000000) };
+            Assert.EndsWith("15 fps; 2000000 bps; gop = ; dscp = ", result.ToString());
         }
 
         [Theory]

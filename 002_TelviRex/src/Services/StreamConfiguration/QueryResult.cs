@@ -100,9 +100,9 @@ namespace TelviRex.Services.StreamConfiguration
 				}
 				else if (encoding == "MPEG4" || encoding == "H264")
 				{
-					var bitrate = (int)this.FindSetting("bitrate");
-					var gop = (int)this.FindSetting("gop");
-					var dscp = (int)this.FindSetting("dscp");
+					var bitrate = (int?)this.FindSetting("bitrate");
+					var gop = (int?)this.FindSetting("gop");
+					var dscp = (int?)this.FindSetting("dscp");
 
 					subString = String.Format("{0} bps; gop = {1}; dscp = {2}", bitrate, gop, dscp);
 				}
