@@ -616,11 +616,9 @@ namespace TelviRex.Stream
 
             if (pEnableSSL)
             {
-                ((BasicHttpBinding)(object)binding).Security.Mode = BasicHttpSecurityMode.TransportWithMessageCredential;
-                ((BasicHttpBinding)(object)binding).Security.Transport.ClientCredentialType = HttpClientCredentialType.None;
-                ((BasicHttpBinding)(object)binding).Security.Transport.ProxyCredentialType = HttpProxyCredentialType.None;
-                ((BasicHttpBinding)(object)binding).Security.Message.ClientCredentialType = BasicHttpMessageCredentialType.UserName;
-                ((BasicHttpBinding)(object)binding).Security.Message.AlgorithmSuite = System.ServiceModel.Security.SecurityAlgorithmSuite.Default;
+                TransportSecurityBindingElement sec = SecurityBindingElement.CreateUserNameOverTransportBindingElement();
+                sec.DefaultAlgorithmSuite = System.ServiceModel.Security.SecurityAlgorithmSuite.Default;
+                ((CustomBinding)binding).Elements.Insert(0, sec);
             }
             else
             {
