@@ -93,6 +93,11 @@ namespace Suite.Tests
                 var rotation = head.Kept("velocity").Element("rotation");
                 // The head's own limits (0 to 14000 and 4400); the tilt is clamped to -100 %.
                 Assert.Equal(new[] { "7000", "-4400" }, new[] { (string)rotation.Element("x"), (string)rotation.Element("y") });
+                // New limits count from the next command on.
+                ptz.SetVelocityLimits(new VelocityLimits { rotation = new AxisLimits { xMin = 0, xMax = 8000, xMaxSpecified = true, yMin = 0, yMax = 2000, yMaxSpecified = true } });
+                ptz.SetVelocity(0.5, 1.0);
+                rotation = head.Kept("velocity").Element("rotation");
+                Assert.Equal(new[] { "4000", "2000" }, new[] { (string)rotation.Element("x"), (string)rotation.Element("y") });
 
                 Assert.Equal(0, ptz.GetPosition().rotation.y);
                 ptz.SetPosition(new Velocity { rotation = new Xyz { x = 10, xSpecified = true, y = 20, ySpecified = true } });

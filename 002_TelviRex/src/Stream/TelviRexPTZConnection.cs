@@ -253,8 +253,9 @@ namespace TelviRex.Stream
         {
             ThrowExceptionIfNecessary();
             PositioningControl.SetVelocityLimits(limits);
-            // Resets the cache right after the write, but only when the 15-minute window has
-            // passed. Within the window, the old limits are still served.
+            // Resets the cache right after the write, so the new limits are read back from the
+            // device at once.
+            lock (VelocityLimitLock) SavedVelocityLimits = null;
             GetSavedVelocityLimits();
         }
 
