@@ -111,7 +111,7 @@ namespace TelviRex.Stream
         /// </summary>
         public bool Contains(long Position)
         {
-            TelviRexTime pos = new TelviRexTime(Position);
+            TelviRexTime pos = new TelviRexTime(DateTime.FromFileTime(Position));
             // Both ends are inclusive: a position equal to EndTime counts as contained.
             return pos >= this.StartTime && pos <= this.EndTime;
         }
