@@ -99,7 +99,7 @@ namespace TelviRex
 
         public static TimeSpan operator +(TelviRexTime t1, TelviRexTime t2)
         {
-            return t1 + t2;
+            return new TimeSpan(t1.Time.Ticks + t2.Time.Ticks);
         }
 
         /// <summary>
