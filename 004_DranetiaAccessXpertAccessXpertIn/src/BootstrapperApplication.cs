@@ -52,10 +52,10 @@ namespace Dranetia.AccessXpert.AccessXpertInstaller.BootstrapperUI
                                                 {
                                                         MessageBoxModel messageBoxModel = new MessageBoxModel();
                                                         messageBoxModel.ShowCustomMessage("Another instance of this setup is already running and cannot be launched more than once at a time.", "Exit", false, "AccessXpert Video Integration");
-                                                        // Engine.Quit does not return from Run, so the code
-                                                        // below still runs after it; what follows must
-                                                        // tolerate that.
+                                                        // Engine.Quit does not return from Run, so Run
+                                                        // returns here itself.
                                                         Engine.Quit(0);
+                                                        return;
                                                 }
                                                 // The key is opened under the current user only, so
                                                 // a conflicting install recorded for another user or
@@ -67,6 +67,7 @@ namespace Dranetia.AccessXpert.AccessXpertInstaller.BootstrapperUI
                                                         messageBoxModel.ShowCustomMessage("You must uninstall KeepGenericVideoIntegration to continue with the installation.", "Exit", false, "AccessXpert Video Integration");
                                                         keepgenericAXkey.Close();
                                                         Engine.Quit(0);
+                                                        return;
                                                 }
                                                 var window = new MainWindow(viewModel);
                                                 // Only the full-UI path shows the window; the silent
