@@ -118,10 +118,10 @@ namespace Dranetia.AccessXpert.AccessXpertInstaller.BootstrapperUI.ViewModels
                         var pdfPath = Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location),
                            "AccessXpert Integration with VideoXpert and DigitalSentry_Document.pdf");
 
-                        // A relative Uri keeps the full path text unchanged, so FileName gets the
+                        // An absolute Uri's LocalPath gives back the full path, so FileName gets the
                         // same path as pdfPath.
-                        var pdfRelativePath = new Uri(pdfPath, UriKind.Relative);
-                        procDoc.StartInfo.FileName = pdfRelativePath.ToString();
+                        var pdfUri = new Uri(pdfPath, UriKind.Absolute);
+                        procDoc.StartInfo.FileName = pdfUri.LocalPath;
                         procDoc.Start();
                         // WaitForExit blocks the calling thread until the viewer process exits.
                         procDoc.WaitForExit();
