@@ -127,7 +127,7 @@ namespace Dranetia.Keep.VideoIntegration.Common
                     string resolution = String.Empty;
                     string md_unicast = String.Empty;
 
-                    if (Convert.ToString(datainterface.DataEncodingId).Trim().Length > 0)
+                    if (!String.IsNullOrWhiteSpace(datainterface.DataEncodingId))
                     {
                         encodingId = datainterface.DataEncodingId;
                     }
