@@ -57,8 +57,8 @@ namespace Suite.Tests
             recorder.Cameras.Add(new RecorderCamera(1, "Lobby", new PTZControl()));
             recorder.Cameras.Add(new RecorderCamera(2, "Dock"));
 
-            // The host gets its view only after the awaits: a WinForms control would take over this
-            // thread's synchronization context, and nothing pumps it here.
+            // The host gets no view: a WinForms control would take over this thread's
+            // synchronization context, and nothing pumps it here.
             var host = new WindowsFormsHost();
             Assert.Throws<ArgumentException>(() => new DigitalSentryControl("127.0.0.1", "operator", "wrong", 18600, host, "Site1"));
             Assert.Throws<ArgumentException>(() => new DigitalSentryControl("127.0.0.1", "operator", "secret", 18609, host, "Site1"));
@@ -76,7 +76,6 @@ namespace Suite.Tests
                 Assert.Equal(0, control.Forward());
                 await control.SetCameraAsync(new Camera { Id = "9" });
                 Assert.Null(control.TakeSnapshot());
-                host.Child = new VideoViewForm();
             }
         }
 
@@ -112,6 +111,7 @@ namespace Suite.Tests
                 DateTime seek = start.AddMinutes(5);
                 control.Seek(seek);
                 Assert.True(SpinWait.SpinUntil(() => { Application.DoEvents(); return control.PlaybackPosition() == seek; }, 5000));
+                Assert.Single(StreamRenderInfoCollection.Instance, r => r.RenderDestination == host.Child);
                 control.ExportClip(System.IO.Path.Combine(System.IO.Path.GetTempPath(), "lobby.mp4"));
             }
             SynchronizationContext.SetSynchronizationContext(context);

@@ -241,13 +241,13 @@ namespace Dranetia.Keep.VideoIntegration.DigitalSentry {
                 TimeEnd = _videoSearch.TimeEnd.ToUniversalTime()
             };
             _seekVideoSearch.InputStreams.Add(GetSelectedCamera(_selectedCamera.Id));
-            // The handler is attached after the async search starts; a search that finishes first
-            // would never start playback.
-            _seekVideoSearch.PerformSearchAsync();
+            // The handler is attached before the async search starts so a fast search still
+            // starts playback.
             _seekVideoSearch.SearchCompleted += (object sender, AsyncCompletedEventArgs e) => {
-                // Seek flag keeps the old render and skips the explicit Play call.
+                // Seek flag skips the explicit Play call.
                 StartPlayback(_seekVideoSearch, true);
             };
+            _seekVideoSearch.PerformSearchAsync();
         }
 
         /// <summary>
@@ -350,7 +350,7 @@ namespace Dranetia.Keep.VideoIntegration.DigitalSentry {
                 var stream = videoSearch?.OutputStreams?.FindByNumber(Convert.ToInt32(_selectedCamera.Id));
                 if (stream != null) {
                     // Stop the current render when the function is called with new search instance (seek calls)
-                    if (_renderInfo != null && !isSeekingVideo) {
+                    if (_renderInfo != null) {
                         _renderInfo.Unrender();
                         _renderInfo = null;
                     }
@@ -376,6 +376,9 @@ namespace Dranetia.Keep.VideoIntegration.DigitalSentry {
                         }
                         // After a seek this replaces the search, so PlaybackPosition and later
                         // seeks use the seek start.
+                        if (isSeekingVideo && _videoSearch != videoSearch) {
+                            _videoSearch?.TryDispose();
+                        }
                         _videoSearch = videoSearch;
                     } else {
                         AppLogger.Error("StartPlayback() : Stream failed");
@@ -536,15 +539,15 @@ namespace Dranetia.Keep.VideoIntegration.DigitalSentry {
         }
 
         /// <summary>
-        /// Clears transport, render and search before a new stream; needs a host with a child or it
-        /// throws.
+        /// Clears transport, render and search before a new stream; refreshes the host child when
+        /// one exists.
         /// </summary>
         private void ResetStreamParams() {
             _ptzControl?.TryDispose();
             _transportControl?.TryDispose();
             _renderInfo?.TryDispose();
             _videoSearch?.TryDispose();
-            _videoPlayerHost.Child.Refresh();
+            _videoPlayerHost?.Child?.Refresh();
         }
 
 
