@@ -463,7 +463,7 @@ namespace Dranetia.Keep.VideoIntegration.VideoXpert
                     { 
                         // The media control already exists here, so only the data source would be
                         // swapped. The window and the event subscriptions stay as they are.
-                        if (CurrentDataSource == null && dataSource.Id != CurrentDataSource.Id)
+                        if (_mediaControl.CurrentDataSource == null || dataSource.Id != _mediaControl.CurrentDataSource.Id)
                         {
                             _mediaControl.Stop();
                             _mediaControl.SetDataSource(dataSource, selInterface, null, null);
