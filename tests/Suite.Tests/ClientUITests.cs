@@ -116,6 +116,11 @@ namespace Suite.Tests
             Size noGlyph = link.GetPreferredSize(new Size(600, 0));
             Assert.True(narrow.Width <= 150 && narrow.Width < wide.Width);
             Assert.True(noGlyph.Width < wide.Width);
+            // Without a glyph the text still starts after the left padding, as OnLayout places it.
+            link.Padding = new Padding(link.Padding.Left + 20, link.Padding.Top, link.Padding.Right, link.Padding.Bottom);
+            Assert.Equal(noGlyph.Width + 20, link.GetPreferredSize(new Size(600, 0)).Width);
+            link.PerformClick();
+            link.Enabled = false;
             link.PerformClick();
             Assert.Equal(1, clicks);
         }

@@ -583,7 +583,7 @@ namespace Zenvito.Client.UI.Windows {
 			picture.Padding = new System.Windows.Forms.Padding(this.Padding.Left, this.Padding.Top, 5, 0);
 			if (this.NoGlyph) {
 				picture.SizeMode = System.Windows.Forms.PictureBoxSizeMode.Normal;
-				picture.Size = Size.Empty;
+				picture.Size = new System.Drawing.Size(this.Padding.Left, 0);
 			}
 			else {
 				picture.SizeMode = System.Windows.Forms.PictureBoxSizeMode.AutoSize;
@@ -715,8 +715,10 @@ namespace Zenvito.Client.UI.Windows {
 		/// Only present to fulfill the IButtonControl contract.
 		/// </summary>
 		public void PerformClick() {
-			// Calls OnClick directly, bypassing the Enabled check a real mouse click would have.
-			this.OnClick(EventArgs.Empty);
+			// Calls OnClick directly, but only while the button is enabled, as a real mouse click would.
+			if (this.Enabled) {
+				this.OnClick(EventArgs.Empty);
+			}
 		}
 		
 		/// <summary>
