@@ -156,6 +156,14 @@ namespace Suite.Tests
 
             Assert.Equal(new[] { "-1>0:Live", "-1>1:Search", "-1>0:Export", "0>2:Export", "0>-1:Live" }, changes);
             Assert.Equal(new[] { search, export }, menu.MenuItems.Cast<Label>());
+
+            // Colours, underlining and font reach the labels at once, not on the next hover.
+            menu.MenuItemColor = Color.Teal;
+            menu.LinkBehavior = LinkBehavior.AlwaysUnderline;
+            Assert.Equal(Color.Teal, search.ForeColor);
+            Assert.True(search.Font.Underline);
+            menu.Font = new Font(menu.Font.FontFamily, 14);
+            Assert.Equal(14, search.Font.Size);
         }
 
         [Fact]

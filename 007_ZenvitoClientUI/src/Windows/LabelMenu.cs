@@ -240,6 +240,7 @@ namespace Zenvito.Client.UI.Windows {
 			{
 				if( !Equals(MenuItemColor, value) ) {
 					_menuItemColor = value;
+					SetAppearance();
 				} // if
 			} // set
 		} // MenuItemColor
@@ -257,6 +258,7 @@ namespace Zenvito.Client.UI.Windows {
 			{
 				if( !Equals(MenuHoverItemColor, value) ) {
 					_menuHoverItemColor = value;
+					SetAppearance();
 				} // if
 			} // set
 		} // MenuHoverItemColor
@@ -274,6 +276,7 @@ namespace Zenvito.Client.UI.Windows {
 			{
 				if( !Equals(MenuDisabledItemColor, value) ) {
 					_menuDisabledItemColor = value;
+					SetAppearance();
 				} // if
 			} // set
 		} // MenuDisabledItemColor
@@ -292,6 +295,7 @@ namespace Zenvito.Client.UI.Windows {
 			{
 				if( LinkBehavior != value ) {
 					_linkBehavior = value;
+					SetAppearance();
 					if( _hoverMenuItem != null ) {
 						_hoverMenuItem.Invalidate();
 					} // if
@@ -585,13 +589,21 @@ namespace Zenvito.Client.UI.Windows {
 		/// </summary>
 		protected override void OnFontChanged(EventArgs e) {
 
-			if( _underlineFont != null ) {
-				_underlineFont.Dispose();
-				_underlineFont = null;
-			} // if
+			Font oldUnderlineFont = _underlineFont;
 			// Rebuilt now so the underlined font matches the new family and size before labels are
 			// styled again.
 			_underlineFont = new Font(Font.FontFamily, Font.Size, FontStyle.Underline);
+			if( oldUnderlineFont != null && oldUnderlineFont.Equals(_underlineFont) ) {
+				// Labels keep an equal font they already hold, so the old one stays in use.
+				_underlineFont.Dispose();
+				_underlineFont = oldUnderlineFont;
+				oldUnderlineFont = null;
+			} // if
+			SetAppearance();
+
+			if( oldUnderlineFont != null ) {
+				oldUnderlineFont.Dispose();
+			} // if
 
 			base.OnFontChanged(e);
 		} // OnFontChanged()
