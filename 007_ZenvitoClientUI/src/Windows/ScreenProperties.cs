@@ -19,13 +19,20 @@ namespace Zenvito.Client.UI.Windows
 		{
 			int ypix = 100;
 
-			System.Drawing.Graphics graphics = System.Drawing.Graphics.FromHwnd(hWnd);
-			
-			// The device context must be released before returning; a throw from GetDeviceCaps
-			// would skip the release.
-			IntPtr hDC = graphics.GetHdc();
-			ypix = GetDeviceCaps(hDC.ToInt32(), LOGPIXELSY);
-			graphics.ReleaseHdc(hDC);
+			using (System.Drawing.Graphics graphics = System.Drawing.Graphics.FromHwnd(hWnd))
+			{
+				// The device context must be released before returning, even if GetDeviceCaps
+				// throws.
+				IntPtr hDC = graphics.GetHdc();
+				try
+				{
+					ypix = GetDeviceCaps(hDC.ToInt32(), LOGPIXELSY);
+				}
+				finally
+				{
+					graphics.ReleaseHdc(hDC);
+				}
+			}
 			return ypix;
 		}
 
