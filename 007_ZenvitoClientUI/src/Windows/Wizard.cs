@@ -716,6 +716,8 @@ namespace Zenvito.Client.UI.Windows
 				Clean();
 			}
 
+			this._result = result;
+
 			OnWizardEndRun(cancelled);
 
 			ResetState();
