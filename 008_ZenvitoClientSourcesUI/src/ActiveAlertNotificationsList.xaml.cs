@@ -66,9 +66,8 @@ namespace Zenvito.Client.Sources.UI
         {
             try
             {
-                // An empty source list leaves the view as it is, including for Reset, so the view
-                // is not cleared when the list empties.
-                if (list == null || list.Count == 0)
+                // A null source list leaves the view as it is.
+                if (list == null)
                     return;
 
                 switch (e.ListChangedType)
@@ -96,8 +95,8 @@ namespace Zenvito.Client.Sources.UI
                         break;
 
                     case ListChangedType.Reset:
-                        // A reset rebuilds every row from the list and selects the last one, which
-                        // is non-null here because the list is not empty.
+                        // A reset rebuilds every row from the list and selects the last one, if the
+                        // list is not empty.
                         _aaItemsList.Items.Clear();
                         ListViewItem last = null;
                         for (int i = 0; i < list.Count; i++)
@@ -106,8 +105,11 @@ namespace Zenvito.Client.Sources.UI
                             last.Content = list[i];
                             _aaItemsList.Items.Add(last);
                         }
-                        _aaItemsList.ScrollIntoView(last);
-                        _aaItemsList.SelectedItem = last;
+                        if (last != null)
+                        {
+                            _aaItemsList.ScrollIntoView(last);
+                            _aaItemsList.SelectedItem = last;
+                        }
                         break;
                 }
             }
