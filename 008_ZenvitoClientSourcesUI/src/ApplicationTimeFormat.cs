@@ -265,7 +265,7 @@ namespace Zenvito.Client.Sources.UI
                         // UTC+2 gives 08:00 UTC, and a server bias of -5h then gives 03:00.
                         date = DateTime.SpecifyKind(date, DateTimeKind.Local);
                         date = date.ToUniversalTime();
-                        date = date + serverLocalBias;
+                        date = DateTime.SpecifyKind(date + serverLocalBias, DateTimeKind.Local);
                         break;
                     case ClientTimeFormat.GMTTime:
                         // A GMT value is relabelled Local only so that the DST check below treats
