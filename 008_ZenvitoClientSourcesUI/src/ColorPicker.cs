@@ -1095,7 +1095,7 @@ namespace Zenvito.Client.Sources.UI
 			this._valueRect = new Rectangle(
 				this._wheelRect.Right,
 				this._wheelRect.Top,
-				displayRect.Width - this._wheelRect.Right,
+				displayRect.Right - this._wheelRect.Right,
 				this._wheelRect.Height);
 
 			//Set the Value bar rect
@@ -1110,7 +1110,7 @@ namespace Zenvito.Client.Sources.UI
 				this._wheelRect.Left,
 				this._wheelRect.Bottom,
 				this._wheelRect.Width,//Same width as the wheel
-				displayRect.Height - this._wheelRect.Bottom);
+				displayRect.Bottom - this._wheelRect.Bottom);
 
 			//Set the alpha bar rect
 			this._alphaBarRect = new Rectangle(
