@@ -101,6 +101,7 @@ namespace Zenvito.Client.Sources.UI
 
                                 DisplayBarItem modifiedListItem = new DisplayBarItem();
                                 modifiedListItem.UnderlyingObject = subtractedRvb;
+                                CalculateRelativeBarHeight(modifiedListItem);
 
 
                                 _listItems[removedRvb.TimeStart] = modifiedListItem;
@@ -191,6 +192,7 @@ namespace Zenvito.Client.Sources.UI
         {
             _listItems.Clear();
             _listBar.Items.Clear();
+            _largestSampleCount = 0;
 
             // The last slot starts before the end but can run past it when Duration is not a
             // multiple of 15 minutes.
