@@ -213,6 +213,9 @@ namespace Zenvito.Client.Sources.UI
             long indexOfExisting = 0;
             if ((dtExisting = IsInCache(dtNew)) == null)
             {
+                if (dtNew.FieldNames.Contains("EventID") && dtNew.FieldNames.Contains("StartTime"))
+                    return null;
+
                 // Fallback match by camera and event type returns the cache key, or zero if
                 // nothing matches.
                 indexOfExisting = AnalyzeAndFind(dtNew);
