@@ -508,7 +508,7 @@ namespace Zenvito.Client.Sources.UI
 				// Only focus moving within the list drives keyboard selection; focus entering from
 				// outside leaves the selection alone.
 				if (oldFocus != null && listBox.IsAncestorOf(oldFocus) || oldFocus == listBox) // check whether focus is moving within ListBox
-					listBox.MakeKeyboardSelection(listBox.LastActionItem);
+					listBox.MakeKeyboardSelection(newFocusedItem);
 			}
 		}
 
