@@ -56,9 +56,9 @@ namespace Zenvito.Client.Sources.UI
         {
             try
             {
-                // An empty source list is ignored even for Reset, so clearing the source leaves
-                // the old entries on screen.
-                if (list == null || list.Count == 0)
+                // A missing source list is ignored; an empty one is still applied so that clearing
+                // the source also clears the entries on screen.
+                if (list == null)
                     return;
                 switch (e.ListChangedType)
                 {
