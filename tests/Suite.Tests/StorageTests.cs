@@ -93,6 +93,12 @@ namespace Suite.Tests
 
             var unmatched = DataFile("e.xpa", "MinimumSampleTime 5\nMaximumSampleTime 9\nStream video 1 5 9 Side\n");
             Assert.Throws<EmtpyDataFileArchiveStorageException>(() => unmatched.Analyze());
+
+            // A file that the provider can't load under its ".xpa" name gets its own name back.
+            var unloadable = DataFile("f.tmp", TwoStreams);
+            File.WriteAllText(Path.Combine(_dir, "f.xpa.index"), "Broken\n");
+            Assert.Throws<InvalidDataFileArchiveStorageException>(() => unloadable.Analyze());
+            Assert.True(File.Exists(unloadable.AbsolutePath));
         }
 
         [Fact]

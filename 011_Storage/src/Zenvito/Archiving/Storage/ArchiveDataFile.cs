@@ -310,6 +310,8 @@ namespace Zenvito.Archiving.Storage {
 						}
 					}
 					
+					List<StreamSettings> newStreamsSettings;
+					try {
 					CZenvitoFileProvider fileProvider = new CZenvitoFileProviderClass();
 					if (fileProvider == null) {
 						throw NewInvalidArchiveDataFileException1(intXPAFileName);
@@ -320,7 +322,7 @@ namespace Zenvito.Archiving.Storage {
 						throw NewInvalidArchiveDataFileException2(intXPAFileName, intXPAFileNameCopy, ret);
 					}
 					
-					List<StreamSettings> newStreamsSettings = new List<StreamSettings>(streamsSettings.Length);
+					newStreamsSettings = new List<StreamSettings>(streamsSettings.Length);
 					if (newStreamsSettings == null) {
 						throw NewInvalidArchiveDataFileException3(intXPAFileName);
 					}
@@ -383,6 +385,7 @@ namespace Zenvito.Archiving.Storage {
 						}
 					}
 					System.Runtime.InteropServices.Marshal.ReleaseComObject(fileProvider);
+					} finally {
 					
 					// The original name must be restored before any exception below. Otherwise the
 					// file is left under the ".xpa" name, and AbsolutePath no longer points at it.
@@ -392,6 +395,7 @@ namespace Zenvito.Archiving.Storage {
 						} catch (Exception) {
 							throw NewInvalidArchiveDataFileException0(intXPAFileName, intXPAFileNameCopy, intXPAFileName);
 						}
+					}
 					}
 
 					// No provider stream matched any configured stream by name.
