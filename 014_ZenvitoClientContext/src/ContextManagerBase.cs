@@ -113,9 +113,14 @@ namespace Zenvito.Client.Context
                         lock (_invalidationLock)
                         {
                             _invalidateId++;
-                            _token.Cancel();
+                            if (_token != null)
+                                _token.Cancel();
                         }
-                        break;
+                        // If the holder has already let go, it may have missed the new id, so
+                        // run the pass here; otherwise the holder sees the id when it releases.
+                        tryEntered = Monitor.TryEnter(_providers);
+                        if (!tryEntered)
+                            break;
                     }
                 }
                 finally
@@ -211,6 +216,9 @@ namespace Zenvito.Client.Context
                 Console.WriteLine("ContextManagerBase::OnContextNodeChanged: Exception at BuildSubTree: {0}", ex.Message);
                 throw;
             }
+
+            if (_lastInvalidateId != _invalidateId)
+                Invalidate();
         }
 
         /// <summary>
@@ -357,10 +365,13 @@ namespace Zenvito.Client.Context
                 return;
             if (_providers == null)
                 _providers = new List<IContextProvider>();
-            if (_providers.Contains(contextProvider))
-                return;
-            contextProvider.Manager = this;
-            _providers.Add(contextProvider);
+            lock (_providers)
+            {
+                if (_providers.Contains(contextProvider))
+                    return;
+                contextProvider.Manager = this;
+                _providers.Add(contextProvider);
+            }
         }
 
         public void RemoveContextProvider(IContextProvider contextProvider)
@@ -368,7 +379,8 @@ namespace Zenvito.Client.Context
             if (contextProvider == null)
                 return;
             contextProvider.Manager = null;
-            _providers.Remove(contextProvider);
+            lock (_providers)
+                _providers.Remove(contextProvider);
         }
 
         public override string ToString()

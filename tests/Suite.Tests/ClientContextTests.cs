@@ -18,10 +18,11 @@ namespace Suite.Tests
             public readonly Dictionary<string, string[]> Names = new Dictionary<string, string[]>();
             public readonly Dictionary<string, object> Objects = new Dictionary<string, object>();
             public bool RemoveOnRefresh;
+            public Action Refreshing = () => { };
             public IContextManager Manager { get; set; }
             public string[] SupportedKeys { get { return Names.Keys.ToArray(); } }
             public bool SupportsKey(string key) { return Names.ContainsKey(key); }
-            public bool Refresh(IContextNode item) { return RemoveOnRefresh; }
+            public bool Refresh(IContextNode item) { Refreshing(); return RemoveOnRefresh; }
 
             public IContextNode[] GetContextNodes(IContextNode parent, string key)
             {
@@ -143,6 +144,29 @@ namespace Suite.Tests
             Assert.Equal(new[] { "South" }, manager.Items.Select(n => n.Name));
             Assert.Null(north.Parent);
             Assert.Equal("Door", door.Name);
+        }
+
+        [Fact]
+        public void Invalidate_AskedForDuringABranchRefreshRunsAfterIt()
+        {
+            var provider = SitesAndCameras();
+            var manager = new XmlContextManager(Hierarchy);
+            manager.AddContextProvider(provider);
+            Exception failure = null;
+            provider.Refreshing = () =>
+            {
+                var other = new System.Threading.Thread(() =>
+                {
+                    try { manager.Invalidate(); }
+                    catch (Exception e) { failure = e; }
+                });
+                other.Start();
+                other.Join();
+            };
+
+            manager.Invalidate(new ContextNode("site") { Name = "North" });
+            Assert.Null(failure);
+            Assert.Equal(new[] { "North", "South" }, manager.Items.Select(n => n.Name));
         }
 
         [Fact]
