@@ -95,7 +95,7 @@ namespace Zenvito.Client.Context
             // becomes a move to the last slot.
             if (_nodes.ContainsKey(CreateKey(item)))
             {
-                int i = IndexOf(item);
+                int i = IndexOf(_nodes[CreateKey(item)]);
                 if (index == Count)
                     index = Count - 1;
                 if (i != index && index < Count)

@@ -85,6 +85,10 @@ namespace Suite.Tests
             Assert.Equal("site:North\\camera:Door\\", north.Items[0].Path);
             Assert.Single(changes);
             Assert.Null(changes[0].Item);
+
+            // A second node with the same key and name moves the one already there.
+            north.Items.Add(new ContextNode("camera") { Name = "Door" });
+            Assert.Equal(new[] { "Gate", "Door" }, north.Items.Select(n => n.Name));
         }
 
         [Fact]
