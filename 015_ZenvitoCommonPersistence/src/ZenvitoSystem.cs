@@ -480,9 +480,9 @@ namespace Zenvito.Common.Persistence
     					bool wasUnreachable = IsUnreachable;
 
     				    _connectionState = value;
-    					// The event is raised as ConnectionStatus, not ConnectionState, so a
-    					// listener bound to the status text refreshes.
-    					NotifyPropertyChanged( "ConnectionStatus" );
+    					// The event is raised as ConnectionState so a listener bound to the
+    					// state refreshes.
+    					NotifyPropertyChanged( "ConnectionState" );
     					if( IsConnected != wasConnected )
     						NotifyPropertyChanged( "IsConnected" );
 

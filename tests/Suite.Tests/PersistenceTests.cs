@@ -75,7 +75,7 @@ namespace Suite.Tests
             system.ConnectionState = ConnectionState.Connecting;
             system.ConnectionState = ConnectionState.Connected;
             system.IsUnreachable = true;
-            Assert.Equal(new[] { "ConnectionStatus", "IsConnecting", "ConnectionStatus", "IsConnected", "IsConnecting" }, changes);
+            Assert.Equal(new[] { "ConnectionState", "IsConnecting", "ConnectionState", "IsConnected", "IsConnecting" }, changes);
             Assert.Equal(ConnectionState.Connected, system.ConnectionState);
 
             system.ConnectionState = ConnectionState.Disconnected;
