@@ -169,7 +169,7 @@ namespace Suite.Tests
         [Fact]
         public void ColorPicker_ReportsColorChanges()
         {
-            using (var picker = new ColorPicker())
+            using (var picker = new PressablePicker())
             {
                 int changes = 0;
                 picker.ColorChanged += (s, e) => changes++;
@@ -179,6 +179,21 @@ namespace Suite.Tests
                 picker.SelectedColor = Color.FromArgb(128, 255, 0, 0);
                 Assert.Equal(128, picker.SelectedColor.A);
                 Assert.Equal(2, changes);
+
+                // Inside a 20-pixel border the wheel ends at 147, and the alpha bar fills the room
+                // below it, down to the border.
+                picker.Size = new Size(200, 200);
+                picker.BorderWidth = 20;
+                picker.Press(130, 165);
+                Assert.InRange(picker.SelectedColor.A, 200, 254);
+            }
+        }
+
+        private class PressablePicker : ColorPicker
+        {
+            public void Press(int x, int y)
+            {
+                OnMouseDown(new MouseEventArgs(MouseButtons.Left, 1, x, y, 0));
             }
         }
     }

@@ -814,7 +814,7 @@ namespace Zenvito.Client.UI.Windows
 
             _valueRect = new Rectangle(_wheelRect.Right,
                                        _wheelRect.Top,
-                                       (newClientRect.Width - _wheelRect.Right),
+                                       (newClientRect.Right - _wheelRect.Right),
                                        _wheelRect.Height);
             _valueBarRect = new Rectangle(_valueRect.Left + barWidth,
                                           _wheelCircleRect.Top,
@@ -824,7 +824,7 @@ namespace Zenvito.Client.UI.Windows
             _alphaRect = new Rectangle(_wheelRect.Left,
                                         _wheelRect.Bottom,
                                         _wheelRect.Width,
-                                        newClientRect.Height - _wheelRect.Bottom);
+                                        newClientRect.Bottom - _wheelRect.Bottom);
             _alphaBarRect = new Rectangle(_wheelCircleRect.Left,
                                         _alphaRect.Top + barWidth,
                                         _wheelCircleRect.Width,
