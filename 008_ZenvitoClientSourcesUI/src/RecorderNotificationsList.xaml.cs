@@ -74,11 +74,11 @@ namespace Zenvito.Client.Sources.UI
         {
             try
             {
-                if (list == null || list.Count == 0)
+                if (list == null)
                     return;
 
-                // The view is bound on the first non-empty change rather than in the constructor,
-                // so FindResource runs once the control's resources are available.
+                // The view is bound on the first change rather than in the constructor, so
+                // FindResource runs once the control's resources are available.
                 if (_recorderNotificationsListView.ItemsSource == null)
                 {
                     CollectionViewSource srcViewCollection = this.FindResource("_srcViewCollection") as CollectionViewSource;
