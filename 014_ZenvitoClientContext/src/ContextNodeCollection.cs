@@ -93,9 +93,10 @@ namespace Zenvito.Client.Context
 
             // A key already present is treated as a move, not a duplicate: inserting at Count
             // becomes a move to the last slot.
-            if (_nodes.ContainsKey(CreateKey(item)))
+            IContextNode existing;
+            if (_nodes.TryGetValue(CreateKey(item), out existing))
             {
-                int i = IndexOf(_nodes[CreateKey(item)]);
+                int i = IndexOf(existing);
                 if (index == Count)
                     index = Count - 1;
                 if (i != index && index < Count)
