@@ -339,6 +339,8 @@ ErrorHandlingCopyFileExit:
         Exit Function
 
 ErrorHandlingCopyFile:
+        If lngSource <> 0 Then FileClose(lngSource)
+        If lngDest <> 0 Then FileClose(lngDest)
         Err.Raise(Err.Number,, Err.Description)
 
         Resume ErrorHandlingCopyFileExit
@@ -426,6 +428,7 @@ GetFileExit:
         Exit Function
 
 ErrorHandlingGetFile:
+        If lngFileNo <> 0 Then FileClose(lngFileNo)
         Err.Raise(Err.Number, "cFileUtil:   GetFile", Err.Description)
 
         Resume GetFileExit
@@ -458,6 +461,7 @@ AppendToTextExit:
         Exit Function
 
 ErrorHandlingAppendToText:
+        If lngFileNo <> 0 Then FileClose(lngFileNo)
         Err.Raise(Err.Number,
                   "AppendToText",
                   Err.Description)
@@ -511,6 +515,7 @@ SaveTextToFileExit:
         Exit Function
 
 ErrorHandlingSaveTextToFile:
+        If lngFileNo <> 0 Then FileClose(lngFileNo)
         Err.Raise(Err.Number, "cFileUtil:   SaveTextToFile", Err.Description)
 
         SaveTextToFile = False
