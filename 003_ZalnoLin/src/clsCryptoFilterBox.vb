@@ -71,7 +71,7 @@ Friend Class clsCryptoFilterBox
     Private Const CRYPT_EXPORTABLE As Short = &H1
 
     Private Declare Function GetVersionEx Lib "kernel32" Alias "GetVersionExA" (ByRef lpVersionInformation As OSVERSIONINFO) As Integer
-    Private Declare Function CryptAcquireContext Lib "advapi32.dll" Alias "CryptAcquireContextA" (ByRef phProv As Integer, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef pszContainer As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef pszProvider As String, ByVal dwProvType As Integer, ByVal dwFlags As Integer) As Integer
+    Private Declare Function CryptAcquireContext Lib "advapi32.dll" Alias "CryptAcquireContextA" (ByRef phProv As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal pszContainer As String, <MarshalAs(UnmanagedType.LPStr)> ByVal pszProvider As String, ByVal dwProvType As Integer, ByVal dwFlags As Integer) As Integer
     Private Declare Function CryptCreateHash Lib "advapi32.dll" (ByVal hProv As Integer, ByVal Algid As Integer, ByVal hKey As Integer, ByVal dwFlags As Integer, ByRef phHash As Integer) As Integer
     Private Declare Function CryptDeriveKey Lib "advapi32.dll" (ByVal hProv As Integer, ByVal Algid As Integer, ByVal hBaseData As Integer, ByVal dwFlags As Integer, ByRef phKey As Integer) As Integer
     Private Declare Function CryptDestroyHash Lib "advapi32.dll" (ByVal hHash As Integer) As Integer
@@ -231,6 +231,9 @@ L1:
 
         Exit Function
 L0:
+        If hKey Then lngReturn = CryptDestroyKey(hKey)
+        If hHash Then lngReturn = CryptDestroyHash(hHash)
+        If hProv Then lngReturn = CryptReleaseContext(hProv, 0)
         Select Case Err.Number
             Case ASI_CRYPT_ERRORS.ASI_CRYPT_ERROR_CryptAcquireContext
                 Err.Raise(ASI_CRYPT_ERRORS.ASI_CRYPT_ERROR_CryptAcquireContext, "EncryptStr Function", "CryptAcquireContext Error")
@@ -341,6 +344,9 @@ L0:
 
         Exit Sub
 L1:
+        If hKey Then lngReturn = CryptDestroyKey(hKey)
+        If hHash Then lngReturn = CryptDestroyHash(hHash)
+        If hProv Then lngReturn = CryptReleaseContext(hProv, 0)
         Select Case Err.Number
             Case ASI_CRYPT_ERRORS.ASI_CRYPT_ERROR_CryptAcquireContext
                 Err.Raise(ASI_CRYPT_ERRORS.ASI_CRYPT_ERROR_CryptAcquireContext, "Decrypt Function", "CryptAcquireContext Error")
