@@ -72,7 +72,14 @@ ExitProc:
 		End If
 		Exit Sub
 ErrorHandler: 
-		Err.Raise(Err.Number, Err.Source, Err.Description)
+		mlngErrNumber = Err.Number
+		mstrErrDescription = Err.Description
+		mstrErrSource = Err.Source
+		If Not (rsUpgrade Is Nothing) Then
+			rsUpgrade.Close()
+			rsUpgrade = Nothing
+		End If
+		Err.Raise(mlngErrNumber, mstrErrSource, mstrErrDescription)
 		Resume ExitProc
 		
 	End Sub
@@ -112,7 +119,14 @@ ExitProc:
 		End If
 		Exit Function
 ErrorHandler: 
-		Err.Raise(Err.Number, Err.Source, Err.Description)
+		mlngErrNumber = Err.Number
+		mstrErrDescription = Err.Description
+		mstrErrSource = Err.Source
+		If Not (rsResult Is Nothing) Then
+			rsResult.Close()
+			rsResult = Nothing
+		End If
+		Err.Raise(mlngErrNumber, mstrErrSource, mstrErrDescription)
 		Resume ExitProc
 	End Function
 	Private Function GetDBVersion() As String
