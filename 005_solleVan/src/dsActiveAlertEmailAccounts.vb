@@ -90,9 +90,8 @@ Imports VB = Microsoft.VisualBasic
 
             For i = 1 To mCol.Count
                 objEmailAccount = mCol.Item(i)
-                ' The stored address must equal the lower-cased, trimmed argument exactly, while
-                ' GetAccountByAddress folds case on both sides.
-                If objEmailAccount.EmailAccount = LCase(Trim(EmailAddress)) Then
+                ' Matching folds case and trims on both sides, as GetAccountByAddress does.
+                If LCase(Trim(objEmailAccount.EmailAccount)) = LCase(Trim(EmailAddress)) Then
                     ' Exit For is required because removing shifts later items down while the loop
                     ' bound was fixed at the start.
                     Remove(i)
@@ -120,9 +119,12 @@ Imports VB = Microsoft.VisualBasic
                 strSQL = "sp_DelActiveAlertEmail N'" & Replace(EmailAddress, "'", "''") & "', '" & mobjMySystem.Environment.IPAddress & "'"
 
                 ' The cached list changes only after the procedure succeeds. A failed call leaves
-                ' the list as it was and raises nothing.
+                ' the list as it was and raises the connection's error.
                 If mobjMyConnection.ExecSQLFull(strSQL, False) Then
                     DelFromCol(EmailAddress)
+                Else
+                    'failed for some reason, possibly lack of permissions
+                    Err.Raise(mobjMyConnection.ErrorNumber, "mobjMyConnection", mobjMyConnection.ErrorDescription)
                 End If
 
             End If
@@ -343,11 +345,11 @@ ErrorHandler:
 
 ErrorHandler:
 
-        Err.Raise(Err.Number, Err.Source & "->dsActiveAlertEmailAccounts.GetData", Err.Description)
         If Not objRS Is Nothing Then
             objRS.Close()
         End If
         objRS = Nothing
+        Err.Raise(Err.Number, Err.Source & "->dsActiveAlertEmailAccounts.GetData", Err.Description)
 
     End Sub
 	
