@@ -59,6 +59,7 @@ Imports ADODB
                 .MoveFirst()
                 Do While Not .EOF
                     Add(CInt(.Fields("ArchiveDeviceId").Value), CStr(.Fields("ArchiveDeviceName").Value), CBool(.Fields("Active").Value), CShort(.Fields("DriveId").Value), CBool(.Fields("ReservedForRestore").Value))
+                    mCol.Item(CStr(CInt(.Fields("ArchiveDeviceId").Value))).MaintenanceMode = CBool(.Fields("MaintMode").Value)
                     .MoveNext()
                 Loop
             End With
@@ -408,6 +409,10 @@ CleanUp:
 
         GoTo CleanUp
 ErrHandler:
+        If Not rs Is Nothing Then
+            rs.Close()
+            rs = Nothing
+        End If
         Err.Raise(Err.Number, Err.Source & " AddArchiveDevice", Err.Description)
         Resume CleanUp
 
@@ -571,6 +576,10 @@ ErrHandler:
         End If
         GoTo CleanUp
 ErrHandler:
+        If Not rs Is Nothing Then
+            rs.Close()
+            rs = Nothing
+        End If
         Err.Raise(Err.Number, Err.Source & " ArchiveDevices:GetData ", Err.Description)
         Resume CleanUp
 
