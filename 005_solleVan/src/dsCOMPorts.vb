@@ -45,6 +45,9 @@ L0:
         Dim sPortName As String
         Dim strSQL As String
         Dim rs As Recordset
+        Dim lErrNum As Integer
+        Dim sErrSrc As String
+        Dim sErrDesc As String
 
         rs = Nothing
 
@@ -97,7 +100,14 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
-        Err.Raise(Err.Number, Err.Source, Err.Description)
+        lErrNum = Err.Number
+        sErrSrc = Err.Source
+        sErrDesc = Err.Description
+        If Not rs Is Nothing Then
+            rs.Close()
+            rs = Nothing
+        End If
+        Err.Raise(lErrNum, sErrSrc, sErrDesc)
         Resume PROC_EXIT
     End Sub
 
