@@ -59,8 +59,8 @@ Imports ADODB
     End Property
 
 	''' <summary>
-	''' Builds a new dsActiveCameras on each call by looking up every member's CameraID in the
-	''' shared list. Requires ActiveCameras to have been set.
+	''' Builds a new dsActiveCameras on each call by looking up every local member's CameraID in the
+	''' shared list. IP camera members are not included. Requires ActiveCameras to have been set.
 	''' </summary>
 	Public ReadOnly Property MyCameras() As dsActiveCameras
 		Get
@@ -68,7 +68,7 @@ Imports ADODB
 			Dim oCC As dsCameraSpecial = Nothing
 			If mobjMyCameras.Count > 0 Then
 				For Each oCC In mobjMyCameras
-					col.AddByObject(mobjActiveCameras.Item(oCC.CameraID))
+					If oCC.IsIPCamera = False Then col.AddByObject(mobjActiveCameras.Item(oCC.CameraID))
 				Next oCC
 			End If
 			MyCameras = col
