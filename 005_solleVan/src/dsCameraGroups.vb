@@ -206,10 +206,10 @@ RenameErr:
                     If (Not UpdateExistingGroup2(objCamGroup)) Then : Err.Raise(100, "SaveCameraGroup", "Error trying to save this camera group.")
                     End If
                 End If
+                'assume update worked, set back to not changed
+                objCamGroup.AudioChanged = False
+                objCamGroup = Nothing
             End If
-            'assume update worked, set back to not changed
-            objCamGroup.AudioChanged = False
-            objCamGroup = Nothing
         End If
         Exit Function
 Err_Renamed:
@@ -357,6 +357,11 @@ Err_Renamed:
         Dim objCtrl As dsCameraSpecial
         Dim strSQL As String
         Dim blnHasAudio2 As Boolean
+        Dim intErrNum As Integer
+        Dim strErrSrc As String = ""
+        Dim strErrDesc As String = ""
+
+        On Error GoTo Err_Renamed
 
         ReturnValue = False
         If (ConnectionInfoValid()) Then
@@ -415,11 +420,17 @@ ExitFunc:
         mobjMyConnection.CloseConnection()
 
         UpdateExistingGroup2 = ReturnValue
+        If intErrNum <> 0 Then
+            On Error GoTo 0
+            Err.Raise(intErrNum, strErrSrc & "->dsCameraGroups.UpdateExistingGroup2", strErrDesc)
+        End If
 
         Exit Function
 
 Err_Renamed:
-        Err.Raise(Err.Number, Err.Source & "->dsCameraGroups.UpdateExistingGroup2", Err.Description)
+        intErrNum = Err.Number
+        strErrSrc = Err.Source
+        strErrDesc = Err.Description
         ReturnValue = False
         Resume ExitFunc
     End Function
@@ -430,6 +441,9 @@ Err_Renamed:
         Dim i As Short
         Dim objAI As dsAudioChannelInGroup
         Dim objCamG As dsCameraSpecial
+        Dim intErrNum As Integer
+        Dim strErrSrc As String = ""
+        Dim strErrDesc As String = ""
         Dim strSQL As String
 
         On Error GoTo Err_Renamed
@@ -494,11 +508,17 @@ ExitFunc:
         mobjMyConnection.CloseConnection()
 
         AddNewGroup2 = ReturnValue
+        If intErrNum <> 0 Then
+            On Error GoTo 0
+            Err.Raise(intErrNum, strErrSrc & "->dsCameraGroups.AddNewGroup2", strErrDesc)
+        End If
 
         Exit Function
 
 Err_Renamed:
-        Err.Raise(Err.Number, Err.Source & "->dsCameraGroups.AddNewGroup2", Err.Description)
+        intErrNum = Err.Number
+        strErrSrc = Err.Source
+        strErrDesc = Err.Description
         Resume ExitFunc
     End Function
     Private Function AddNewGroup(ByVal GroupName As String, ByVal Cam1 As String, ByVal Cam2 As String, _
@@ -574,10 +594,10 @@ Err_Renamed:
 
             If ConnectionInfoValid() Then
                 If GroupExists(Trim(GroupName)) Then
-                    Call UpdateExistingGroup(Trim(GroupName), Trim(Cam1), Trim(Cam2), _
+                    SaveGroup = UpdateExistingGroup(Trim(GroupName), Trim(Cam1), Trim(Cam2), _
                     Trim(Cam3), Trim(Cam4), Trim(Cam5), Trim(Cam6), Trim(Cam7), Trim(Cam8), Trim(Cam9))
                 Else
-                    Call AddNewGroup(Trim(GroupName), Trim(Cam1), Trim(Cam2), _
+                    SaveGroup = AddNewGroup(Trim(GroupName), Trim(Cam1), Trim(Cam2), _
                     Trim(Cam3), Trim(Cam4), Trim(Cam5), Trim(Cam6), Trim(Cam7), Trim(Cam8), Trim(Cam9))
                 End If
             End If
@@ -691,6 +711,7 @@ Err_Renamed:
             End If
         Else
             If ConnectionInfoValid() Then
+                mCol = New Collection
                 'get the camera groups
                 strSQL = "sp_GetAllCameraGroups"
                 Using objDS As System.Data.DataSet = mobjMyConnection.GetDataSetFromSQL(strSQL, False)
