@@ -421,6 +421,7 @@ Public Class dsCameraInputTop
 		End If
 		
 		If bError = True Then
+			On Error GoTo 0
 			Err.Raise(vbObjectError + 100, "Saving Camera Data", "Error trying to save camera data; Extended error information: " & vbCrLf & msLastErrorString)
 		End If
 		
@@ -534,6 +535,11 @@ ErrorHandler:
 					
 					lRes = .ExecCommand(oCmd, True)
 				End With
+				
+				If lRes <> 0 Then
+					bSuccess = False
+					msLastErrorString = "Error trying to delete the schedule from the database."
+				End If
 				
 				If lRes = 0 Then
 					
