@@ -134,8 +134,11 @@ FINISHED:
 		Exit Sub
 		
 err_Renamed: 
-		Err.Raise(Err.Number, Err.Source, Err.Description)
+		Dim lngErrNum As Integer = Err.Number
+		Dim strErrSource As String = Err.Source
+		Dim strErrDesc As String = Err.Description
 		lngRet = mobjMyConnection.CloseConnection() 
+		Err.Raise(lngErrNum, strErrSource, strErrDesc)
 		'resume
 		Resume FINISHED
 		
@@ -751,14 +754,14 @@ ERROR_RENAMED:
                                         End If
                                     End If
                                 Case "imagequalitymedium"
-                                    If (CInt(.Fields("value").Value) >= 0 And CInt(.Fields("value").Value) <= 10) Then
-                                        If IsNumeric(.Fields("value").Value) Then
+                                    If IsNumeric(.Fields("value").Value) Then
+                                        If (CInt(.Fields("value").Value) >= 0 And CInt(.Fields("value").Value) <= 10) Then
                                             mobjCameraData.ImageQualityMedium = .Fields("value").Value
                                         End If
                                     End If
                                 Case "imagequalityfast"
-                                    If (CInt(.Fields("value").Value) >= 0 And CInt(.Fields("value").Value) <= 10) Then
-                                        If IsNumeric(.Fields("value").Value) Then
+                                    If IsNumeric(.Fields("value").Value) Then
+                                        If (CInt(.Fields("value").Value) >= 0 And CInt(.Fields("value").Value) <= 10) Then
                                             mobjCameraData.ImageQualityFast = .Fields("value").Value
                                         End If
                                     End If
@@ -1044,6 +1047,7 @@ FINISHED:
         End If
         Exit Sub
 ErrHandler:
+        If Not (rstRecords Is Nothing) Then rstRecords.Close()
         Err.Raise(Err.Number, Err.Source, Err.Description)
         'resume
         Resume FINISHED
@@ -1281,6 +1285,7 @@ FINISHED:
         Exit Sub
 
 err_Renamed:
+        If Not (rstRecords Is Nothing) Then rstRecords.Close()
         Err.Raise(Err.Number, Err.Source & " RefreshActiveData ", Err.Description)
         'resume
         Resume FINISHED
