@@ -1070,11 +1070,11 @@ ErrorHandler:
 
 
 
-        ' "/" divides in floating point and the result is rounded into a Short. For example
-        ' InputNumber 39 with ZeroBased True gives ChannelInput 40, and 40 / 32 = 1.25 rounds to
-        ' board 1, while 40 Mod 32 gives camera 8.
-        BoardNumber = ChannelInput / 32
-        CameraNumber = ChannelInput Mod 32
+        ' Channels 1 to 32 are board 1, 33 to 64 board 2, and so on. For example
+        ' InputNumber 39 with ZeroBased True gives ChannelInput 40, which is board 2,
+        ' camera 8.
+        BoardNumber = (ChannelInput - 1) \ 32 + 1
+        CameraNumber = ((ChannelInput - 1) Mod 32) + 1
 
         'CameraID comprises VAUID, Board number, and camera number
         tempDeviceID = ComputerId & "BRD" & BoardNumber & "CAM" & VB6.Format(CameraNumber, "0#")
@@ -1241,11 +1241,11 @@ ExitFunction:
         mdteRefreshAsOf = Now
         Exit Sub
 ErrorHandler:
-        Err.Raise(Err.Number, Err.Source & "->dsComputer.RefreshVideoAnalysis", Err.Description)
         If Not (rsTemp Is Nothing) Then
             rsTemp.Close()
             rsTemp = Nothing
         End If
+        Err.Raise(Err.Number, Err.Source & "->dsComputer.RefreshVideoAnalysis", Err.Description)
     End Sub
     Public Sub ArchiveRestoreUpdate(ByVal Drive As String, ByVal MinFreeMB As Integer)
         'Description: Saved the drive to be used as the video archive/restore temp terminal
