@@ -52,7 +52,12 @@ Exit_Renamed:
 ' A failure while removing or re-adding, such as the new name already being in use, is passed to
 ' the caller.
 Err_AddAlreadyExists:
-        Err.Raise(Err.Number, Err.Source, Err.Description)
+        Dim nRenameErr As Integer = Err.Number
+        Dim sRenameSrc As String = Err.Source
+        Dim sRenameDesc As String = Err.Description
+        'put the entry back under its old key
+        Me.mCol.Add(obj, OldName, Nothing, Nothing)
+        Err.Raise(nRenameErr, sRenameSrc, sRenameDesc)
 
         Resume Exit_Renamed
 Err_Renamed:
@@ -158,7 +163,7 @@ Err_Renamed:
         'make sure there isnt a new one already
         If Me.ComputerExistsID(0) Then
             'remove it
-            Me.Remove("3.RAY14159")
+            Me.RemoveByComputerID(0)
         End If
 
         Dim ComputerName As String
@@ -239,7 +244,14 @@ Exit_Renamed:
 
         Exit Function
 Err_Renamed:
-        Err.Raise(Err.Number, Err.Source, Err.Description)
+        Dim nCreateErr As Integer = Err.Number
+        Dim sCreateSrc As String = Err.Source
+        Dim sCreateDesc As String = Err.Description
+        If Not rs Is Nothing Then
+            rs.Close()
+            rs = Nothing
+        End If
+        Err.Raise(nCreateErr, sCreateSrc, sCreateDesc)
         Resume Exit_Renamed
         Resume
     End Function
@@ -247,8 +259,18 @@ Err_Renamed:
     Public Sub CancelAdd()
         If Me.ComputerExistsID(0) Then
             'remove it
-            Me.Remove("3.RAY14159")
+            Me.RemoveByComputerID(0)
         End If
+    End Sub
+
+    Private Sub RemoveByComputerID(ByVal ID As Integer)
+        Dim i As Integer
+        For i = 1 To mCol.Count
+            If CType(mCol.Item(i), dsComputer).ComputerId = ID Then
+                mCol.Remove(i)
+                Exit For
+            End If
+        Next i
     End Sub
 
     ''' <summary>
