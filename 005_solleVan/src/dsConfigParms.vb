@@ -169,7 +169,8 @@ Imports System.Runtime.InteropServices
                 ' succeeds.
                 oTmpParm = mCol.Item(ParentKey & SubKey)
                 oTmpParm.OriginalDescription = oTmpParm.Description
-                oTmpParm.OriginalValue = oTmpParm.Value
+                oTmpParm.Value = Value
+                oTmpParm.OriginalValue = Value
             End If
         End If
     End Sub
