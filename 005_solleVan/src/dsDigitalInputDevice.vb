@@ -338,8 +338,15 @@ CleanUp:
         If objPoint Is Nothing = False Then objPoint = Nothing
         Exit Sub
 CatchAllError:
-        Err.Raise(Err.Number, Err.Source & " GetDigitalInputDevice ", Err.Description)
-        bValid = mobjMyConnection.CloseConnection
+        Dim lErrNumber As Integer = Err.Number
+        Dim sErrSource As String = Err.Source & " GetDigitalInputDevice "
+        Dim sErrDescription As String = Err.Description
+        If ((rs Is Nothing) = False) Then
+            rs.Close()
+            rs = Nothing
+        End If
+        If Not UseExistingConnection Then bValid = mobjMyConnection.CloseConnection
+        Err.Raise(lErrNumber, sErrSource, sErrDescription)
         Resume CleanUp
         Resume
     End Sub
@@ -405,8 +412,8 @@ CatchAllError:
                     '*********************************************
                     MakeCopy()
                     '*********************************************
-                    bValid = mobjMyConnection.CloseConnection
                 End If
+                bValid = mobjMyConnection.CloseConnection
             End If
         End If
 CleanUp:
@@ -417,8 +424,15 @@ CleanUp:
         If objPoint Is Nothing = False Then objPoint = Nothing
         Exit Sub
 CatchAllError:
-        Err.Raise(Err.Number, Err.Source & " GetDigitalInputDevice ", Err.Description)
+        Dim lErrNumber As Integer = Err.Number
+        Dim sErrSource As String = Err.Source & " GetDigitalInputDevice "
+        Dim sErrDescription As String = Err.Description
+        If ((rs Is Nothing) = False) Then
+            rs.Close()
+            rs = Nothing
+        End If
         bValid = mobjMyConnection.CloseConnection
+        Err.Raise(lErrNumber, sErrSource, sErrDescription)
         Resume CleanUp
     End Sub
 
@@ -569,10 +583,10 @@ CatchAllError:
                 Next objC
                 If Not objC Is Nothing Then objC = Nothing
                 If Not objT Is Nothing Then objT = Nothing
+                ' Refreshing the snapshot here makes Changed report False after the save.
+                MakeCopy()
             End If
         End If
-        ' Refreshing the snapshot here makes Changed report False after the save.
-        MakeCopy()
 CleanUp:
         If UpdateDataSources = True Then
             ' Called only when at least one point was written.
@@ -585,7 +599,13 @@ CleanUp:
         If Not objT Is Nothing Then objT = Nothing
         Exit Sub
 CatchAllError:
-        Err.Raise(Err.Number, Err.Source & " SavingDigitalInputPoints ", Err.Description)
+        Dim lErrNumber As Integer = Err.Number
+        Dim sErrSource As String = Err.Source & " SavingDigitalInputPoints "
+        Dim sErrDescription As String = Err.Description
+        If bConnectionOpened = True Then
+            bConnectionOpened = mobjMyConnection.CloseConnection
+        End If
+        Err.Raise(lErrNumber, sErrSource, sErrDescription)
         Resume CleanUp
     End Sub
 
