@@ -67,7 +67,14 @@ CleanUp:
         End If
         Exit Sub
 CatchAllError:
-        Err.Raise(Err.Number, Err.Source & " GetDigitalInputDeviceType ", Err.Description)
+        Dim lErrNumber As Integer = Err.Number
+        Dim sErrSource As String = Err.Source
+        Dim sErrDescription As String = Err.Description
+        If Not rs Is Nothing Then
+            rs.Close()
+            rs = Nothing
+        End If
+        Err.Raise(lErrNumber, sErrSource & " GetDigitalInputDeviceType ", sErrDescription)
         Resume CleanUp
     End Sub
 
