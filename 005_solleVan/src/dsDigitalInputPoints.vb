@@ -64,6 +64,7 @@ Public Class dsDigitalInputPoints
 		
 		' System_Renamed must be set first, because this check copies the user name, password and
 		' server address from it.
+		Try
 		If ConnectionInfoValid Then
 			oRs = mobjMyConnection.GetRecordsetFromSQL("sp_GetAvailableDigitalInputPoints", False)
 			If oRs Is Nothing = False Then
@@ -94,10 +95,12 @@ Public Class dsDigitalInputPoints
 				oRs = Nothing
 			End If
 		End If
+		Finally
 		If oRs Is Nothing = False Then
 			oRs.Close()
 			oRs = Nothing
 		End If
+		End Try
 	End Sub
 	
 	Friend Function GetByDeviceNumber(ByVal DeviceID As Integer, ByVal InputNumber As Short) As dsDigitalInputPoint
