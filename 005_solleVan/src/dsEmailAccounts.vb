@@ -188,8 +188,8 @@ ErrorHandler:
 					' a failed write leaves the properties as they were.
 					If mobjMyConnection.ExecSQLFull(SQL, False) Then
 						msEmailServer = Trim(EmailServer)
-						msEmailUserName = Trim(EmailUserName)
-						msEmailPassword = Trim(EmailPassword)
+						msEmailUserName = NewEmailUserName
+						msEmailPassword = NewEmailPassword
 						msEmailFrom = Trim(EmailFromDomain)
 						UpdateEmailConfigEx = True
 					Else
@@ -201,16 +201,19 @@ ErrorHandler:
 					If blnOK Then
 						SQL = "sp_UpdateEmailConfig "
 						SQL = SQL & "N'" & Replace(Trim(EmailServer), "'", "''") & "'"
-						' By this point msEmailUserName and msEmailPassword already hold the new
-						' trimmed values set after the first call. This second write therefore
-						' stores what the caller passed.
-						SQL = SQL & ", N'" & Trim(modGlobals.FixQuotes(msEmailUserName)) & "'"
-						SQL = SQL & ", N'" & Trim(modGlobals.FixQuotes(msEmailPassword)) & "'"
+						' msEmailUserName and msEmailPassword hold what the first call wrote. This
+						' second write stores what the caller passed, and the cache follows only
+						' when it succeeds.
+						SQL = SQL & ", N'" & Trim(modGlobals.FixQuotes(Trim(EmailUserName))) & "'"
+						SQL = SQL & ", N'" & Trim(modGlobals.FixQuotes(Trim(EmailPassword))) & "'"
 						SQL = SQL & ", N'" & Trim(modGlobals.FixQuotes(EmailFromDomain)) & "'"
 						SQL = SQL & ", '" & mobjMySystem.Environment.IPAddress & "'"
 						If Not mobjMyConnection.ExecSQLFull(SQL, False) Then
 							UpdateEmailConfigEx = False
 							Err.Raise(mobjMyConnection.ErrorNumber, mobjMyConnection.ErrorSource & "->dsEmailAccounts.UpdateEmailConfig", mobjMyConnection.ErrorDescription)
+						Else
+							msEmailUserName = Trim(EmailUserName)
+							msEmailPassword = Trim(EmailPassword)
 						End If
 					End If
 				Else
