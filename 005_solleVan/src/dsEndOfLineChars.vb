@@ -82,8 +82,15 @@ CleanUp:
         End If
         Exit Sub
 ErrHandler:
-        ' Passes the error to the caller with its original number, source and description.
-        Err.Raise(Err.Number, Err.Source, Err.Description)
+        ' Closes the recordset, then passes the error to the caller with its original number, source and description.
+        Dim lErrNumber As Integer = Err.Number
+        Dim sErrSource As String = Err.Source
+        Dim sErrDescription As String = Err.Description
+        If rs Is Nothing = False Then
+            rs.Close()
+            rs = Nothing
+        End If
+        Err.Raise(lErrNumber, sErrSource, sErrDescription)
         Resume CleanUp
     End Sub
     Public Sub SetConnectionTrusted(ByRef _useTrusted As Boolean)
