@@ -917,9 +917,9 @@ HTML_Launch_Error:
             Dim oReg As zcAsiRegistry
             Dim varMaster, varGraph
             varMaster = cAsiSB.GetSysParm("\HKEY_LOCAL_MACHINE\SOFTWARE\BririFen, Inc.\DigitalSENTRY\", "RecordedGraphInUse", Nothing)
-            If IsDBNull(varMaster) Then
+            If varMaster Is Nothing Then
                 varGraph = cAsiSB.GetSysParm("\HKEY_LOCAL_MACHINE\SOFTWARE\BririFen, Inc.\DigitalSENTRY\", "RecordedGraph", Nothing)
-                If IsDBNull(varGraph) Then
+                If varGraph Is Nothing Then
                     ' Me. calls the setter, so an absent or unrecognised RecordedGraph is replaced
                     ' in the registry by the default 2. The bare-name line after it sets the value
                     ' returned. Reading this property can therefore write.
@@ -1394,6 +1394,7 @@ HTML_Launch_Error:
         Dim sVer As String
         Dim sChar As String
         Dim fInfo As ZalnoLin.dsFileInfo
+        Dim sCurVer As String = "0"
 
         GetNewerFile = ""
         fInfo = New ZalnoLin.dsFileInfo
@@ -1412,7 +1413,7 @@ HTML_Launch_Error:
                         End If
                     Next
                     If IsNumeric(sVer) Then
-                        iVer = CInt(sVer)
+                        sCurVer = sChar
                     End If
                 End If
             End If
@@ -1430,7 +1431,7 @@ HTML_Launch_Error:
                         End If
                     Next
                     If IsNumeric(sVer) Then
-                        If CInt(sVer) > iVer Then
+                        If CompareVersions(sChar, sCurVer) > 0 Then
                             GetNewerFile = TestFileName
                         End If
                     End If
@@ -1439,6 +1440,26 @@ HTML_Launch_Error:
         End If
         fInfo = Nothing
 
+    End Function
+
+    ''' <summary>
+    ''' Compares dotted versions segment by segment as digit strings. Positive when sA is higher.
+    ''' </summary>
+    Private Function CompareVersions(ByVal sA As String, ByVal sB As String) As Integer
+        Dim aA() As String = sA.Split("."c)
+        Dim aB() As String = sB.Split("."c)
+        Dim i As Integer
+        Dim sX As String
+        Dim sY As String
+        For i = 0 To Math.Max(aA.Length, aB.Length) - 1
+            sX = ""
+            sY = ""
+            If i < aA.Length Then sX = aA(i).Trim().TrimStart("0"c)
+            If i < aB.Length Then sY = aB(i).Trim().TrimStart("0"c)
+            If sX.Length <> sY.Length Then Return sX.Length.CompareTo(sY.Length)
+            If sX <> sY Then Return String.CompareOrdinal(sX, sY)
+        Next
+        Return 0
     End Function
 
     ''' <summary>
@@ -1901,14 +1922,17 @@ Err_GetOSVersion:
     End Function
 
     ''' <summary>
-    ''' DnsResolve does not throw. With no usable address it returns IPAddress.None, which formats
-    ''' as 255.255.255.255.
+    ''' DnsResolve does not throw. With no usable address it returns IPAddress.None, which is
+    ''' raised here as an error so the caller can fall back to the host name.
     ''' </summary>
     Private Function GetIPAddress() As String
 
         '8/25/2006 - DEV00004313 - Changed LookupIp() to use the .Net framework to derive the default IP address
 
         Dim ipAddress As System.Net.IPAddress = DnsResolve(String.Empty)
+        If ipAddress.Equals(System.Net.IPAddress.None) Then
+            Err.Raise(99999, "GetIPAddress", "No IPv4 address found for this computer.")
+        End If
         Dim sAddress As String = ipAddress.ToString
 
         Return sAddress
