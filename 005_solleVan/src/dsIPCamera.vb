@@ -309,7 +309,7 @@ Option Explicit On
     End Property
     Public Property PortName() As String
         Get
-            If msPortName.Trim = "" Then
+            If Trim(msPortName) = "" Then
                 'Build Port Name from VAU, Board, Input
 
 
