@@ -1659,7 +1659,16 @@ Exit_SaveObject:
         Exit Function
 
 Err_SaveObject:
-        Err.Raise(Err.Number, Err.Source & "->dsIPCameras.SaveObject", Err.Description)
+        Dim lErrNumber As Integer = Err.Number
+        Dim sErrSource As String = Err.Source
+        Dim sErrDescription As String = Err.Description
+        If Not datRecordSet Is Nothing Then
+            If datRecordSet.State <> ObjectStateEnum.adStateClosed Then
+                datRecordSet.Close()
+            End If
+            datRecordSet = Nothing
+        End If
+        Err.Raise(lErrNumber, sErrSource & "->dsIPCameras.SaveObject", sErrDescription)
         Resume Exit_SaveObject
 
     End Function
