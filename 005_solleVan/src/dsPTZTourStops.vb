@@ -13,7 +13,7 @@
             tmpPresetFrom = GetByOrderNum(OrderFrom)
             tmpPresetTo = GetByOrderNum(OrderTo)
             If tmpPresetFrom IsNot Nothing Then
-                If tmpPresetTo IsNot Nothing Then
+                If tmpPresetTo IsNot Nothing AndAlso OrderFrom <> OrderTo Then
                     ' Both stops leave the collection before either is re-added, because each
                     ' one's new key is still held by the other and a duplicate key raises an
                     ' error.
