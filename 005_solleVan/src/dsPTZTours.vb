@@ -453,6 +453,9 @@ L1:
                         Call mobjMyConnection.ExecSQLFull(strSaveSQL, False)
                     End If
 
+                    ' Only a tour that was saved takes its current values as its copy.
+                    apivot.MakeCopy()
+
                 End If
 
             Next apivot
@@ -468,9 +471,8 @@ L1:
             apivot = Nothing
         End If
 
-        ' Runs even when the connection info was invalid or a save returned 0. Every tour then
-        ' takes its current values as its copy.
-        MakeCopy()
+        ' Each saved tour has taken its current values as its copy above. Tours that were not
+        ' saved keep their earlier copy.
 
     End Sub
 	
@@ -643,6 +645,14 @@ L0:
         Exit Sub
 
 L0: 
+        If Not (rsPivot Is Nothing) Then
+            With rsPivot
+                .Close()
+            End With
+
+            rsPivot = Nothing
+        End If
+
         Err.Raise(Err.Number, Err.Source & "->dsPTZTours.GetData", Err.Description)
 
     End Sub
@@ -802,12 +812,11 @@ L0:
 		On Error GoTo L0
 		
 		Dim aPivot As dsPTZTour
-		' Looks up the lower-cased name as a key. Add keys tours by id, so this finds only entries
-		' stored under a name key, as AddByObj stores them. Any error, including a missing key,
-		' gives False.
-		aPivot = CType(mCol.Item(LCase(PTZTourName)), dsPTZTour)
+		' Looks for the name without regard to case, whichever key the tour was stored under.
+		' Any error gives False.
+		aPivot = PTZTourByName(PTZTourName)
+		PTZTourNameExists = Not (aPivot Is Nothing)
 		aPivot = Nothing
-		PTZTourNameExists = True
 		Exit Function
 		
 L0: 
@@ -829,9 +838,14 @@ L0:
 		Dim aPivot As dsPTZTour
 		Dim ReturnValue As dsPTZTour
 		
-		' Uses the same key rule as PTZTourNameExists. A missing name returns Nothing.
-		aPivot = CType(mCol.Item(LCase(PTZTourName)), dsPTZTour)
-		ReturnValue = aPivot
+		' Compares names without regard to case, whichever key the tour was stored under. A
+		' missing name returns Nothing.
+		For Each aPivot In mCol
+			If LCase(aPivot.PTZTourName) = LCase(PTZTourName) Then
+				ReturnValue = aPivot
+				Exit For
+			End If
+		Next aPivot
 		aPivot = Nothing
 		PTZTourByName = ReturnValue
 		Exit Function
