@@ -114,7 +114,14 @@ CleanUpAndExit:
         Exit Sub
 
 LocalError:
-        Err.Raise(Err.Number, Err.Source, Err.Description)
+        Dim lErrNumber As Integer = Err.Number
+        Dim sErrSource As String = Err.Source
+        Dim sErrDescription As String = Err.Description
+        If Not rsTemp Is Nothing Then
+            If rsTemp.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTemp.Close()
+            rsTemp = Nothing
+        End If
+        Err.Raise(lErrNumber, sErrSource, sErrDescription)
         Resume CleanUpAndExit
 
     End Sub
