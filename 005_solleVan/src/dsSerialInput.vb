@@ -36,7 +36,7 @@ Friend Class dsSerialConfigs
 		On Error GoTo NotExists
 		' With Option Strict Off, the Object from Item is converted to dsSerialConfig at run time.
 		sp = mCol.Item(CStr(InputID) & SerialText)
-		SerialInputExists = True
+		SerialInputExists = (sp.SerialID = InputID) AndAlso (LCase(sp.SerialString) = LCase(SerialText))
 
 		sp = Nothing
 
