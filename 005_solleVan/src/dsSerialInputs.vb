@@ -182,8 +182,11 @@ ExitSub:
         Exit Sub
 
 ErrSection:
-        Err.Raise(Err.Number, Err.Source, Err.Description)
+        Dim lngErrNum As Integer = Err.Number
+        Dim strErrSrc As String = Err.Source
+        Dim strErrDesc As String = Err.Description
         Call mobjMyConnection.CloseConnection()
+        Err.Raise(lngErrNum, strErrSrc, strErrDesc)
         Resume ExitSub
     End Sub
 
@@ -236,7 +239,11 @@ ExitSub:
         Exit Sub
 
 ErrSection:
-        Err.Raise(Err.Number, Err.Source, Err.Description)
+        Dim lngErrNum As Integer = Err.Number
+        Dim strErrSrc As String = Err.Source
+        Dim strErrDesc As String = Err.Description
+        Call mobjMyConnection.CloseConnection()
+        Err.Raise(lngErrNum, strErrSrc, strErrDesc)
         Resume ExitSub
     End Sub
 
@@ -524,7 +531,7 @@ ErrSection:
             Next SS
         End If
 
-        If obj.NormalText.Changed() Then
+        If obj.NormalText.Changed() And RetVal Then
             Cmd = New ADODB.Command
             Cmd.CommandText = "sp_SerialNormalText_delete_ForSerialID"
             Cmd.CommandType = ADODB.CommandTypeEnum.adCmdStoredProc
@@ -951,8 +958,15 @@ ExitSub:
         Exit Sub
 
 ErrSection:
-        Err.Raise(Err.Number, Err.Source, Err.Description)
+        Dim lngErrNum As Integer = Err.Number
+        Dim strErrSrc As String = Err.Source
+        Dim strErrDesc As String = Err.Description
+        If (RS Is Nothing) = False Then
+            RS.Close()
+            RS = Nothing
+        End If
         Call mobjMyConnection.CloseConnection()
+        Err.Raise(lngErrNum, strErrSrc, strErrDesc)
         Resume ExitSub
     End Sub
 
@@ -1273,6 +1287,7 @@ ErrSection:
             .SerialString = tmp.SerialString
             .StopBITS = tmp.StopBITS
             .NormalText = tmp.NormalText
+            .PTZTypeId = tmp.PTZTypeId
         End With
 
 ExitFunct:
