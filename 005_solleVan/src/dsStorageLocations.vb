@@ -576,7 +576,14 @@ Cleanup:
         End If
         Exit Sub
 GetDataErr:
-        Err.Raise(Err.Number, Err.Source, Err.Description)
+        Dim lErrNum As Integer = Err.Number
+        Dim sErrSrc As String = Err.Source
+        Dim sErrDesc As String = Err.Description
+        If rscustom Is Nothing = False Then
+            If rscustom.State = ADODB.ObjectStateEnum.adStateOpen Then rscustom.Close()
+            rscustom = Nothing
+        End If
+        Err.Raise(lErrNum, sErrSrc, sErrDesc)
         Resume Cleanup
     End Sub
     Private Function ConnectionInfoValid() As Boolean
