@@ -1205,7 +1205,10 @@ MixedCompressionErr:
 		End Set
 	End Property
 
-	Friend WriteOnly Property SystemsCollection() As dsSystems
+	Friend Property SystemsCollection() As dsSystems
+		Get
+			SystemsCollection = mobjSystemsCollection
+		End Get
 		Set(ByVal Value As dsSystems)
 			mobjSystemsCollection = Value
 		End Set

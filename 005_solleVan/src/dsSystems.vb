@@ -689,7 +689,7 @@ ErrorHandler:
 		
 		If Not mCol Is Nothing Then
 			For Each obj In mCol
-				obj.SystemsCollection = Nothing
+				If obj.SystemsCollection Is Me Then obj.SystemsCollection = Nothing
 			Next obj
 		End If
 		
