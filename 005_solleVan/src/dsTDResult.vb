@@ -132,8 +132,8 @@ Public Class dsTDResult
             lDaylightBias = (marrResults([Index]).StopDaylightBias)
         End If
 
-        udtMungeTime.HiValue = 0
-        udtMungeTime.LoValue = 0
+        udtMungeTime.HiValue = System.BitConverter.ToInt32(System.BitConverter.GetBytes(Decimal.ToOACurrency(udtCurr.Value)), 4)
+        udtMungeTime.LoValue = System.BitConverter.ToInt32(System.BitConverter.GetBytes(Decimal.ToOACurrency(udtCurr.Value)), 0)
 
         'Note that the time zone bias for day light saving is handled automatically
         lDaylightBias = lDaylightBias + marrResults([Index]).TimeZoneBias
@@ -209,8 +209,8 @@ Public Class dsTDResult
 			lDaylightBias = (marrResults([Index]).StopDaylightBias)
 		End If
 		
-		udtMungeTime.HiValue = 0
-		udtMungeTime.LoValue = 0
+		udtMungeTime.HiValue = System.BitConverter.ToInt32(System.BitConverter.GetBytes(Decimal.ToOACurrency(udtCurr.Value)), 4)
+		udtMungeTime.LoValue = System.BitConverter.ToInt32(System.BitConverter.GetBytes(Decimal.ToOACurrency(udtCurr.Value)), 0)
 		
 		'Note that the time zone bias for day light saving is handled automatically
 		lDaylightBias = lDaylightBias + marrResults([Index]).TimeZoneBias
