@@ -64,6 +64,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
         'Check the version of the database to be sure
         'we have the writeprotect option field
         If Not objDBInfo.DatabaseVersionCheck("1.4.1") Then
+            SaveChanges = False
             Exit Function
         End If
 
@@ -75,6 +76,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                         'Only make a copy of the object if it is
                         'successfully changed
                         Ti.MakeCopy()
+                        mrecSortWork = Nothing
                     Else
                         ' This is reached only when SaveTape returns False without raising, which
                         ' happens when the connection info is not valid.
@@ -360,7 +362,7 @@ ErrorHandler:
             Exit Sub
         End If
 
-        ' The work recordset is rebuilt only on the first sort or when a tape has unsaved edits.
+        ' The work recordset is rebuilt only on the first sort, after a tape is saved, or when a tape has unsaved edits.
         ' Otherwise the rows from the last rebuild are re-sorted as they are and no tape values
         ' are read again.
         If mrecSortWork Is Nothing Or Changed() Then
