@@ -74,7 +74,11 @@ ExitProc:
 		Exit Sub
 		
 ErrorHandler: 
-		Err.Raise(Err.Number, Err.Source & "->dsThrottleExemptIPs.SaveData", Err.Description)
+		Dim lngSaveErrNum As Integer = Err.Number
+		Dim strSaveErrSource As String = Err.Source
+		Dim strSaveErrDesc As String = Err.Description
+		mobjMyConnection.CloseConnection()
+		Err.Raise(lngSaveErrNum, strSaveErrSource & "->dsThrottleExemptIPs.SaveData", strSaveErrDesc)
 		Resume ExitProc
 	End Sub
 	
@@ -116,9 +120,11 @@ ErrorHandler:
 				' the trimmed new address. SaveData then sends the entry's OriginalAddress as the
 				' row to update.
 				Obj = mCol.Item(Trim(OriginalAddress))
-				Call Remove(Trim(OriginalAddress))
-				Obj.TCPIPAddress = NewAddress
-				mCol.Add(Obj, Trim(NewAddress))
+				If AddressExists(Trim(NewAddress)) = False OrElse mCol.Item(Trim(NewAddress)) Is Obj Then
+					Call Remove(Trim(OriginalAddress))
+					Obj.TCPIPAddress = NewAddress
+					mCol.Add(Obj, Trim(NewAddress))
+				End If
 				Obj = Nothing
 			End If
 		End If
@@ -213,7 +219,14 @@ ExitProc:
         Exit Sub
 
 ErrorHandler: 
-		Err.Raise(Err.Number, Err.Source & "->dsThrottleExemptIPs.GetData", Err.Description)
+		Dim lngGetErrNum As Integer = Err.Number
+		Dim strGetErrSource As String = Err.Source
+		Dim strGetErrDesc As String = Err.Description
+		If rsServers IsNot Nothing Then
+			rsServers.Close()
+			rsServers = Nothing
+		End If
+		Err.Raise(lngGetErrNum, strGetErrSource & "->dsThrottleExemptIPs.GetData", strGetErrDesc)
 		Resume ExitProc
 	End Sub
 	
