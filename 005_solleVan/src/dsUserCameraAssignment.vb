@@ -283,7 +283,7 @@ ErrHandler:
             Dim ldsCams As dsActiveCameras
             Dim ldsCamSpec As dsCameraSpecial
             If Not mCamPointers Is Nothing Then
-                If (mCamPointers.Count > 0) And (mobjActiveCameras.Count > 0) Then
+                If (mCamPointers.Count > 0) AndAlso (Not mobjActiveCameras Is Nothing) AndAlso (mobjActiveCameras.Count > 0) Then
 
                     ldsCams = New dsActiveCameras
 
@@ -416,7 +416,7 @@ ErrHandler:
                 ' Fill in the Cameras array
                 If (mvarAssignmentType = dsCameraAssignmentType.dsAssignedCameras) Or (mvarAssignmentType = dsCameraAssignmentType.dsVisibleCameras) Then
                     If mvarAssignmentType = dsCameraAssignmentType.dsAssignedCameras Then
-                        SQL = "sp_GetAssignedCameras '" & FixQuotes(mvarUserID) & "'"
+                        SQL = "sp_GetAssignedCameras N'" & FixQuotes(mvarUserID) & "'"
                     Else
                         ' The visible list does not depend on the user, so no user name is passed.
                         SQL = "sp_GetVisibleCameras "
