@@ -16,9 +16,9 @@ Public Class dsUserRightDbRoles
     Public Sub AddMemberDbRole(ByVal MemberName As String, ByVal DbRole As String)
         On Error Resume Next
         Dim s As New dsUserRightDBRole
-        If Not DbRole.Trim = "" And Not MemberName.Trim = "" Then
-            s.DbRole = DbRole.Trim
-            s.MemberName = MemberName.Trim
+        If Not Trim(DbRole) = "" And Not Trim(MemberName) = "" Then
+            s.DbRole = Trim(DbRole)
+            s.MemberName = Trim(MemberName)
 
             _roles.Add(s)
             s = Nothing
