@@ -110,7 +110,7 @@ Imports ZalnoLin
         Get
             Dim lreturn As Boolean
             lreturn = False
-            If CompressionType.CompressionTypeID = DSCompressionTypeId.dsVideoCompTypeWavelet Or CompressionType.CompressionTypeID = DSCompressionTypeId.dsVideoCompTypeXpeg Then
+            If Not CompressionType Is Nothing AndAlso (CompressionType.CompressionTypeID = DSCompressionTypeId.dsVideoCompTypeWavelet Or CompressionType.CompressionTypeID = DSCompressionTypeId.dsVideoCompTypeXpeg) Then
                 lreturn = True
             Else
                 'Temporary, maybe permanent due to testing as of 04/06/13
