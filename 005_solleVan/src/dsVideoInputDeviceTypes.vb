@@ -250,7 +250,7 @@ End Class
                         ' The compression column is optional in the result set. When it is absent,
                         ' or holds -1, the type is taken from the device name: a name containing
                         ' "xpresstx" gets 2 (IPEG), any other name gets 1 (Wavelet).
-                        If lobjRow.Table.Columns.Contains("compressiontypeid") Then
+                        If lobjRow.Table.Columns.Contains("compressiontypeid") AndAlso Not IsDBNull(lobjRow.Item("compressiontypeid")) Then
                             liCompressionTypeId = Convert.ToInt32(lobjRow.Item("compressiontypeid"))
                         End If
                         If liCompressionTypeId = -1 Then
