@@ -426,7 +426,7 @@ ErrorHandler:
 				.AddParamToCommand(cmdSaveVID, "DefaultOutputAlarmState", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 0, objVID.DefaultOutputAlarmState)
 				.AddParamToCommand(cmdSaveVID, "VideoInputDeviceId", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 0, objVID.VideoInputDeviceID)
 				.AddParamToCommand(cmdSaveVID, "ComputerId", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 0, objVID.ComputerID)
-				.AddParamToCommand(cmdSaveVID, "SetAsDefault", DataTypeEnum.adBoolean, ParameterDirectionEnum.adParamInput, 0, False)
+				.AddParamToCommand(cmdSaveVID, "SetAsDefault", DataTypeEnum.adBoolean, ParameterDirectionEnum.adParamInput, 0, SetAsDefault)
 				' UserIP is sent only on schema 2.0.0 or later, and the relay values only on 2.2.2
 				' or later, so the parameter set follows the procedure signature of that schema.
 				If mobjMySystem.DatabaseInfo.DatabaseVersionCheck("2.0.0") = True Then
@@ -591,8 +591,8 @@ ErrorHandler:
 			For Each objComp_dsVideoInputDevice In objComp.VideoInputDevices
 				objComp_dsVideoInputDevice.Inputs = objCamIns
 			Next objComp_dsVideoInputDevice
+			objComp.VideoInputDevices.GetFastStorageRates(False)
 		End If
-		objComp.VideoInputDevices.GetFastStorageRates(False)
 		' The new boards are marked unchanged, so Changed stays False until the user edits them.
 		MakeCopy()
 ErrorHandlerExit: 
@@ -753,6 +753,10 @@ ErrorHandlerExit:
 		End If
 		Exit Function
 ErrorHandler:
+		If Not objRS Is Nothing Then
+			objRS.Close()
+			objRS = Nothing
+		End If
 		Err.Raise(Err.Number, Err.Source, Err.Description)
 		Resume ErrorHandlerExit
 	End Function
@@ -888,6 +892,10 @@ ErrorHandler:
 		
 		' 4/6/2007
 		Dim strBoardMiscData1 As String
+		Dim bolConnectionOpen As Boolean
+		Dim lngErrNumber As Integer
+		Dim strErrSource As String
+		Dim strErrDescription As String
 		
 		dblFrameSizeMultiplier = GetDefaultFrameSizeMultiplier()
 		
@@ -896,6 +904,7 @@ ErrorHandler:
 			' The collection is rebuilt only when the connection opens. Otherwise the existing
 			' boards stay as they were.
 			If mobjMyConnection.OpenConnection = True Then
+				bolConnectionOpen = True
 				objMyList = mobjMyConnection.GetDataSetFromSQL(strSQL, True)
 				With objMyList
 					mCol = New Collection
@@ -1031,13 +1040,20 @@ ErrorHandler:
 				' Must run before CloseConnection because it reuses the open connection.
 				GetFastStorageRates(True)
 				mobjMyConnection.CloseConnection()
+				bolConnectionOpen = False
 			End If
 		End If
 		MakeCopy()
 ErrorHandlerExit: 
 		Exit Sub
 ErrorHandler: 
-		Err.Raise(Err.Number, Err.Source & "dsVideoInputDevices.GetData", Err.Description)
+		lngErrNumber = Err.Number
+		strErrSource = Err.Source
+		strErrDescription = Err.Description
+		If bolConnectionOpen Then
+			mobjMyConnection.CloseConnection()
+		End If
+		Err.Raise(lngErrNumber, strErrSource & "dsVideoInputDevices.GetData", strErrDescription)
 		Resume ErrorHandlerExit
 	End Sub
 	
