@@ -553,7 +553,11 @@ ObjectCleanUP:
 
 ObjectTrap:
            ReturnVal = False
-           Err.Raise(Err.Number, Err.Source & "->dsZone.SaveNewEmailAccounts", Err.Description)
+           Dim intErrNumber As Integer = Err.Number
+           Dim strErrSource As String = Err.Source
+           Dim strErrDescription As String = Err.Description
+           mobjMyConnection.CloseConnection()
+           Err.Raise(intErrNumber, strErrSource & "->dsZone.SaveNewEmailAccounts", strErrDescription)
 
            GoTo ObjectCleanUP
        End Function
@@ -1196,8 +1200,11 @@ ObjectTrap:
            Exit Sub
 
 Trap:
-           Err.Raise(Err.Number, Err.Source, Err.Description)
+           Dim intErrNumber As Integer = Err.Number
+           Dim strErrSource As String = Err.Source
+           Dim strErrDescription As String = Err.Description
            mobjMyConnection.CloseConnection()
+           Err.Raise(intErrNumber, strErrSource, strErrDescription)
            Resume Next
 
        End Sub
@@ -1724,8 +1731,8 @@ ObjectTrap:
                        End With
                    Next
                End If
+               mobjDigitalConfig.MakeCopy()
            End If
-           mobjDigitalConfig.MakeCopy()
 
 
            ' object cleanup:
@@ -1826,6 +1833,8 @@ ObjectTrap:
 
                    '  get the camera images
                    strSQL = "sp_GetEmailImagesForZone " & mvarZoneID
+                   rstEmailAccounts.Close()
+                   rstEmailAccounts = Nothing
                    rstEmailAccounts = mobjMyConnection.GetRecordsetFromSQL(strSQL, True)
                    If Not rstEmailAccounts Is Nothing Then
                        With rstEmailAccounts
@@ -2026,7 +2035,11 @@ ObjectCleanup:
 
            Exit Sub
 Trap:
-           Err.Raise(Err.Number, Err.Source, Err.Description)
+           Dim intErrNumber As Integer = Err.Number
+           Dim strErrSource As String = Err.Source
+           Dim strErrDescription As String = Err.Description
+           mobjMyConnection.CloseConnection()
+           Err.Raise(intErrNumber, strErrSource, strErrDescription)
            Exit Sub
            Resume
 
