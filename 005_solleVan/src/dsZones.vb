@@ -170,7 +170,7 @@ ErrorHandler:
     ''' </summary>
     Public Function CreateNewZone() As dsZone
         Dim lKey As Object
-        If Me.ZoneExistsID(0) Then
+        If Me.ZoneExistsID(0) AndAlso Me.ZoneExists("3.RAY141592654") Then
             lKey = "3.RAY141592654"
             Me.Remove(lKey)
         End If
