@@ -46,6 +46,8 @@ Module modDateTime
 			If lTZID <> 0 Then
 				If SystemTimeToTzSpecificLocalTime(udtTZInformation, msServerS, lst) <> 0 Then
 					ft.dwHightDateTime = lst.wHour
+					msServerL = lst
+					SystemTimeToFileTime(msServerL, mdteCurrentTimeServer)
 					SetServerInfo = True
 				End If
 			End If
