@@ -26,8 +26,8 @@ Friend Class zcAsiRegistry
 	Const KEY_NOTIFY As Integer = 16
 	
 	'-- open for read access
-	Const KEY_READ As Boolean = True
-	Const KEY_ALL_ACCESS As Boolean = True
+	Const KEY_READ As Integer = ((STANDARD_RIGHTS_READ Or KEY_QUERY_VALUE Or KEY_ENUMERATE_SUB_KEYS Or KEY_NOTIFY) And (Not SYNCHRONIZE))
+	Const KEY_ALL_ACCESS As Integer = &HF003F
 	
 	'-- registry data types
 	Const REG_NONE As Short = (0)
@@ -106,6 +106,9 @@ Friend Class zcAsiRegistry
 	'-- QueryValueEx will return the type and data for the specified value associated
 	'-- with an open registry key.
 	Private Declare Function asi_apiRegQueryValueEx Lib "advapi32" Alias "RegQueryValueExA" (ByVal hKey As Integer, ByVal lpszValueName As String, lpdwReserved As Integer, ByRef lpdwType As Integer, ByRef lpbData As Object, ByRef lpcbData As Integer) As Integer
+	
+	'-- Same call with a string buffer; pass vbNullString to query only type and size.
+	Private Declare Function asi_apiRegQueryValueExString Lib "advapi32" Alias "RegQueryValueExA" (ByVal hKey As Integer, ByVal lpszValueName As String, ByVal lpdwReserved As Integer, ByRef lpdwType As Integer, ByVal lpbData As String, ByRef lpcbData As Integer) As Integer
 	
 	
 	'-- AFAIK this is the way to change the (Default) value
@@ -361,12 +364,12 @@ GetRegistryValueASI_err:
 		' REG_MULTI_SZ.
 		GetRegistryValue = "<Binary Data>"
 		
-		lReturn = asi_apiRegQueryValueEx(hKey, strValue, 0, lDataLenType, 0, lDataLen)
+		lReturn = asi_apiRegQueryValueExString(hKey, strValue, 0, lDataLenType, vbNullString, lDataLen)
 		
 		'-- To do this NT, 95, 98 alike I noticed that if you pass a '0' for
 		'-- the length of the buffer, then this call will always succeed but
 		'-- will alos return the size of the buffer necessary to make this call work.
-		If (lReturn And APPLICATION_ERROR_MASK) = 0 Then
+		If lReturn = ERROR_SEVERITY_SUCCESS Then
 			Select Case lDataLenType
 				Case REG_NONE
 					GetRegistryValue = "REG_NONE"
@@ -374,7 +377,7 @@ GetRegistryValueASI_err:
 					' The reported size includes the terminating null. For example, "abc" reports
 					' 4, reads "abc" plus Chr(0), and the check below trims it to "abc".
 					strData = Space(lDataLen)
-					lReturn = asi_apiRegQueryValueEx(hKey, strValue, 0, lDataLenType, strData, lDataLen)
+					lReturn = asi_apiRegQueryValueExString(hKey, strValue, 0, lDataLenType, strData, lDataLen)
 					If Right(strData, 1) = Chr(0) Then
 						strData = Left(strData, Len(strData) - 1)
 					End If
@@ -413,7 +416,7 @@ GetRegistryValueASI_err:
 		
 		GetRegistryValueFromPath = Nothing
 		
-		If Not IsError(zPriv_GetKeyAndValueFromPath(CStr(strPath), lHandle, strValue)) Then
+		If zPriv_GetKeyAndValueFromPath(CStr(strPath), lHandle, strValue) Is Nothing Then
 			GetRegistryValueFromPath = GetRegistryValue(lHandle, strValue)
 			' The handle opened by the path helper belongs to this method, so it is closed after
 			' the read.
@@ -449,7 +452,10 @@ GetRegistryValueASI_err:
 				bOk = False
 		End Select
 		If bOk = True Then
-			DelValue(lHKEY_Value, strKeyName, strValueName)
+			bOk = DelValue(lHKEY_Value, strKeyName, strValueName)
+		End If
+		If bOk = False Then
+			DeleteRegistryValue = "Unable to delete registry value"
 		End If
 	End Function
 	
@@ -514,6 +520,7 @@ GetRegistryValueASI_err:
 		Exit Function
 		
 SetRegistryValue_err: 
+		If lKeyHandle <> 0 Then lReturn = CYSALIN_API_RegCloseKey(lKeyHandle)
 		SetRegistryValue = False
 		
 	End Function
@@ -582,7 +589,7 @@ SetRegistryValue_err:
 		' then "App", each opened relative to the handle before it.
 		Do While lEnd
 			lReturn = asi_apiRegOpenKeyEx(hKey, Mid(strPath, lStart, lEnd - lStart), 0, KEY_ALL_ACCESS, lHandle)
-			If (lReturn And APPLICATION_ERROR_MASK) = ERROR_SEVERITY_SUCCESS Then
+			If lReturn = ERROR_SEVERITY_SUCCESS Then
 				' The previous handle is closed once the child opens, so only one handle stays
 				' open for the caller.
 				Call asi_apiRegCloseKey(hKey)
