@@ -226,8 +226,8 @@ GetNamePart_Error:
         ' Anything that is not a Label is ignored without error.
         If Not TypeOf argMsgLabel Is System.Windows.Forms.Label Then Exit Sub
 
-        If argMsgLabel.Caption <> argMessage Then
-            argMsgLabel.Caption = argMessage
+        If argMsgLabel.Text <> argMessage Then
+            argMsgLabel.Text = argMessage
         End If
 
 MessageShow_End:
