@@ -387,9 +387,9 @@ Public Module modMain
 
 
     ''' <summary>
-    ''' Returns True when CurrentVersion is at or above CheckVersion. Dots and non-digit characters
-    ''' are removed and the remaining digits are read as one whole number, e.g. "2.0.1" becomes 201
-    ''' and "2.0.0" becomes 200, giving True.
+    ''' Returns True when CurrentVersion is at or above CheckVersion. The versions are compared part
+    ''' by part between the dots, with non-digit characters removed and a missing part counted as 0,
+    ''' e.g. "2.0.1" against "2.0.0" gives True.
     ''' </summary>
     Public Function DBVersionCheck(ByVal CurrentVersion As String, ByVal CheckVersion As String) As Boolean
         On Error GoTo PROC_ERR
@@ -430,7 +430,7 @@ Public Module modMain
             CheckVersionNum = 0
         End If
 
-        DBVersionCheck = CurrentVersionNum >= CheckVersionNum
+        DBVersionCheck = VersionPartsAtLeast(CurrentVersion, CheckVersion)
         Exit Function
 
 ' Any error, such as more digits than a Long can hold, ends here and returns the default False.
@@ -439,6 +439,30 @@ PROC_ERR:
 
         Exit Function
 
+    End Function
+    Private Function VersionPartsAtLeast(ByVal CurrentVersion As String, ByVal CheckVersion As String) As Boolean
+        Dim CurrentParts() As String = Split(CurrentVersion, ".")
+        Dim CheckParts() As String = Split(CheckVersion, ".")
+        Dim iPart As Integer
+        Dim CurrentPart As Long
+        Dim CheckPart As Long
+        For iPart = 0 To Max(UBound(CurrentParts), UBound(CheckParts))
+            CurrentPart = 0
+            CheckPart = 0
+            If iPart <= UBound(CurrentParts) Then CurrentPart = VersionPartValue(CurrentParts(iPart))
+            If iPart <= UBound(CheckParts) Then CheckPart = VersionPartValue(CheckParts(iPart))
+            If CurrentPart <> CheckPart Then Return CurrentPart > CheckPart
+        Next iPart
+        Return True
+    End Function
+    Private Function VersionPartValue(ByVal Part As String) As Long
+        Dim Digits As String = ""
+        Dim iChar As Integer
+        For iChar = 1 To Len(Part)
+            If IsNumeric(Mid(Part, iChar, 1)) Then Digits = Digits & Mid(Part, iChar, 1)
+        Next iChar
+        If Digits = "" Then Return 0
+        Return CLng(Digits)
     End Function
     ''' <summary>
     ''' Doubles every single quote so the value can be placed inside a '...' T-SQL literal, e.g.
@@ -489,7 +513,7 @@ PROC_ERR:
                 For loopCounter = 0 To 3
                     If IsNumeric(octets(loopCounter)) Then
                         ' octetValue is a Short, so a part such as 99999 overflows on this
-                        ' assignment. That error goes to PROC_ERR and is raised to the caller.
+                        ' assignment. That error goes to PROC_ERR, which returns False.
                         octetValue = octets(loopCounter)
                     Else
                         tempValid = False
@@ -510,8 +534,9 @@ PROC_ERR:
         End If
 
 PROC_ERR:
-        ' The error is raised again with this step added to its source, so callers see an
-        ' exception and not a return value.
+        ' An overflowing part returns False. Any other error is raised again with this step added
+        ' to its source, so callers see an exception and not a return value.
+        If TypeOf Err.GetException() Is System.OverflowException Then Return False
         Err.Raise(Err.Number, Err.Source & "->Validing TCP/IP Address", Err.Description)
 
     End Function ' Validate an IP Address
