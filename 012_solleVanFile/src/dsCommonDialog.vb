@@ -45,7 +45,7 @@ Friend Class dsCommonDialog
 		Dim lfClipPrecision As Byte
 		Dim lfQuality As Byte
 		Dim lfPitchAndFamily As Byte
-		<VBFixedArray(LF_FACESIZE)> Public lfFaceName() As Byte
+		<VBFixedArray(LF_FACESIZE), MarshalAs(UnmanagedType.ByValArray, SizeConst:=LF_FACESIZE)> Public lfFaceName() As Byte
 
 		Public Sub Initialize()
 			ReDim lfFaceName(LF_FACESIZE)
@@ -132,7 +132,7 @@ Friend Class dsCommonDialog
 	Private Const FNERR_SUBCLASSFAILURE As Short = &H3001s
 	Private Const GMEM_MOVEABLE As Short = &H2s
 	Private Const GMEM_ZEROINIT As Short = &H40s
-	Private Const GHND As Boolean = True
+	Private Const GHND As Short = GMEM_MOVEABLE Or GMEM_ZEROINIT
 	Private Const LF_FACESIZE As Short = 32
 	Private Const LF_FULLFACESIZE As Short = 64
 	Private Const FW_BOLD As Short = 700
@@ -512,17 +512,20 @@ Friend Class dsCommonDialog
 		lpCustomColor = GlobalLock(hMem)
 		
 		If lpCustomColor = 0 Then
+			GlobalFree(hMem)
 			Exit Sub
 		End If
 		
 		' The custom colour array goes into the locked global block, and the dialog gets a pointer
 		' to that block.
-		CopyMemory(lpCustomColor, alCustColors(0), ihMemSize)
+		Marshal.Copy(alCustColors, 0, New IntPtr(lpCustomColor), alCustColors.Length)
 		
 		CC.lpCustColors = lpCustomColor
 		
 		CC.flags = lFlags
 		lApiReturn = ChooseColor_Renamed(CC)
+		GlobalUnlock(hMem)
+		GlobalFree(hMem)
 		Select Case lApiReturn
 			Case 0 'Cancel was selected;
 				If bCancelError Then
@@ -550,6 +553,7 @@ err_handler:
 		Dim dwBytes As Integer
 		Dim lpLogFont As Integer
 		On Error GoTo err_handler
+		tLogFont.Initialize()
 		
 		iAction = 4
 		lApiReturn = 0
@@ -585,10 +589,11 @@ err_handler:
 		lpLogFont = GlobalLock(lhMemLogFont)
 		
 		If lpLogFont = 0 Then
+			GlobalFree(lhMemLogFont)
 			Exit Sub
 		End If
 		
-		CopyMemory(lpLogFont, tLogFont, dwBytes)
+		Marshal.StructureToPtr(tLogFont, New IntPtr(lpLogFont), False)
 		
 		tCF.lpLogFont = lpLogFont
 		' The dialog works in tenths of a point, so a size of 12 is passed as 120.
@@ -600,12 +605,15 @@ err_handler:
 		Select Case lApiReturn
 			Case 0 'Cancel was selected;
 				If bCancelError Then
+					GlobalUnlock(lhMemLogFont)
+					GlobalFree(lhMemLogFont)
+					On Error GoTo 0
 					Err.Raise(32755)
 				End If
 			Case 1 'OK was selected;
 				' Reads the chosen font back out of the shared block into the local LOGFONT before
 				' checking its fields.
-				CopyMemory(tLogFont, lpLogFont, dwBytes)
+				tLogFont = CType(Marshal.PtrToStructure(New IntPtr(lpLogFont), GetType(LOGFONT)), LOGFONT)
 				
 				' Any weight from 700 upward counts as bold, so heavier weights such as 800 also
 				' set FontBold.
@@ -640,6 +648,8 @@ err_handler:
 			Case Else 'error
 				lExtendedError = CommDlgExtendedError()
 		End Select
+		GlobalUnlock(lhMemLogFont)
+		GlobalFree(lhMemLogFont)
 		
 		Exit Sub
 err_handler: 
@@ -702,9 +712,12 @@ err_handler:
 		DLL_PD.nMaxPage = lMax
 		DLL_PD.nCopies = lCopies
 		lApiReturn = PrintDlg_Renamed(DLL_PD)
+		If DLL_PD.hDevMode <> 0 Then GlobalFree(DLL_PD.hDevMode)
+		If DLL_PD.hDevNames <> 0 Then GlobalFree(DLL_PD.hDevNames)
 		Select Case lApiReturn
 			Case 0 'Cancel was selected;
 				If bCancelError Then
+					On Error GoTo 0
 					Err.Raise(32755)
 				End If
 			Case 1 'OK was selected;
@@ -814,9 +827,11 @@ err_handler:
 		sFile = Left(sFile, lMaxFilename - 1)
 		sFile = sFile & vbNullChar
 		OFN.lpstrFile = sFile
-		' nMaxFile is set only when MaxFileSize is positive.
+		' nMaxFile matches the length of the buffer built above.
 		If lMaxFileSize > 0 Then
 			OFN.nMaxFile = lMaxFileSize
+		Else
+			OFN.nMaxFile = lMaxFilename
 		End If
 		sTitle = sFileTitle
 		' The title buffer is sized the same way as the file buffer, using the same lMaxFilename.
@@ -826,6 +841,7 @@ err_handler:
 		sTitle = Left(sTitle, lMaxFilename - 1)
 		sTitle = sTitle & vbNullChar
 		OFN.lpstrFileTitle = sTitle
+		OFN.nMaxFileTitle = lMaxFilename
 		OFN.lpstrInitialDir = sInitDir
 		OFN.lpstrTitle = sDialogTitle
 		OFN.flags = lFlags
