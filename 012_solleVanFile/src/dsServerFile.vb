@@ -250,7 +250,7 @@ Err_Property: 'Bad Property Value
         Dim iReturn As Windows.Forms.DialogResult
         Dim sTemp As String = ""
 
-        OpenDialog.DefaultExt = "*.ini"
+        OpenDialog.DefaultExt = "ini"
         OpenDialog.Title = Str.GetString("Locate Server List File.")
         OpenDialog.InitialDirectory = FilePath
         OpenDialog.FileName = "SolleVan.INI"
@@ -445,19 +445,19 @@ Err_Error:
             If Not sMessage = "" Then
                 sMessage = sMessage & VB.vbCrLf
             End If
-            sMessage = "Unable to write: AutoConnect To " & msINIFileName
+            sMessage = sMessage & "Unable to write: AutoConnect To " & msINIFileName
         End If
         If ReadINI.WriteStringValue(msINIFileName, SystemName, mINI_TCP, CStr(dsiAnotherSystem.TCPIPAddress)) Then
             If Not sMessage = "" Then
                 sMessage = sMessage & VB.vbCrLf
             End If
-            sMessage = "Unable to write: TCPIPAddress To " & msINIFileName
+            sMessage = sMessage & "Unable to write: TCPIPAddress To " & msINIFileName
         End If
         If ReadINI.WriteStringValue(msINIFileName, SystemName, mINI_REFRESH, CStr(dsiAnotherSystem.RefreshInterval)) Then
             If Not sMessage = "" Then
                 sMessage = sMessage & VB.vbCrLf
             End If
-            sMessage = "Unable to write: RefreshInterval To " & msINIFileName
+            sMessage = sMessage & "Unable to write: RefreshInterval To " & msINIFileName
         End If
         If Not sMessage = "" Then
         End If
@@ -806,8 +806,10 @@ Err_Error:
             rstdss.MoveNext()
         Loop
 
-        mrecServersFileData.MoveLast()
-        mrecServersFileData.MoveFirst()
+        If Not (mrecServersFileData.BOF And mrecServersFileData.EOF) Then
+            mrecServersFileData.MoveLast()
+            mrecServersFileData.MoveFirst()
+        End If
 
         'Load the configuration into the collection.
         BuildCollection()
