@@ -66,6 +66,7 @@ Imports ADODB
         End If
         GoTo CleanUp
 ErrHandler:
+        If Not rs Is Nothing Then rs.Close()
         Err.Raise(Err.Number, Err.Source & "->SortMe", Err.Description)
         Resume CleanUp
 

@@ -740,6 +740,7 @@ ExitFunction:
         LicenseData = tempLicense
         Exit Function
 ErrorHandler:
+        If Not rsTemp Is Nothing Then rsTemp.Close()
         Err.Raise(Err.Number, Err.Source & "->dsComputer.GetLicenseData", Err.Description)
         Resume ExitFunction
     End Function
@@ -801,6 +802,7 @@ ExitFunction:
         Exit Function
 ErrorHandler:
 
+        If Not rsTemp Is Nothing Then rsTemp.Close()
         Err.Raise(Err.Number, Err.Source & "->dsComputer.GetLicenseData2", Err.Description)
         Resume ExitFunction
     End Function
@@ -1711,6 +1713,7 @@ ReturnResults:
         Exit Function
 ErrorHandler:
         SerialInputUsedInZone = False
+        If Not rsTemp Is Nothing Then rsTemp.Close()
         Err.Raise(Err.Number, Err.Source, Err.Description)
         Resume ReturnResults
     End Function

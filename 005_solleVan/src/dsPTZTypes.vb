@@ -106,6 +106,7 @@ CleanUp:
         Exit Sub
 
 LocalError:
+        If Not rsTemp Is Nothing Then rsTemp.Close()
         Err.Raise(Err.Number, Err.Source & "->dsPTZTypes.GetData", Err.Description)
         Resume CleanUp
 

@@ -286,6 +286,7 @@ ExitSub:
         Exit Function
 
 ErrSection:
+        If Not RS Is Nothing Then RS.Close()
         Err.Raise(Err.Number, Err.Source & "->NumberPTZCamerasOnInput", Err.Description)
         Resume ExitSub
     End Function
@@ -803,8 +804,11 @@ ExitSub:
 
 ErrSection:
         RetVal = 0
-        Err.Raise(Err.Number, Err.Source, Err.Description)
+        Dim lngErrNum As Integer = Err.Number
+        Dim strErrSrc As String = Err.Source
+        Dim strErrDesc As String = Err.Description
         Call mobjMyConnection.CloseConnection()
+        Err.Raise(lngErrNum, strErrSrc, strErrDesc)
         Resume ExitSub
     End Function
 
@@ -1037,6 +1041,7 @@ ExitSub:
         Exit Sub
 
 ErrSection:
+        If Not RS Is Nothing Then RS.Close()
         Err.Raise(Err.Number, Err.Source, Err.Description)
         Resume ExitSub
     End Sub
@@ -1105,6 +1110,7 @@ ExitSub:
         Exit Sub
 
 ErrSection:
+        If Not RS Is Nothing Then RS.Close()
         Err.Raise(Err.Number, Err.Source, Err.Description)
         Resume ExitSub
     End Sub
@@ -1175,6 +1181,7 @@ ExitSub:
         Exit Sub
 
 ErrSection:
+        If Not RS Is Nothing Then RS.Close()
         Err.Raise(Err.Number, Err.Source, Err.Description)
         Resume ExitSub
     End Sub
@@ -1243,6 +1250,7 @@ ExitSub:
         Exit Sub
 
 ErrSection:
+        If Not RS Is Nothing Then RS.Close()
         Err.Raise(Err.Number, Err.Source, Err.Description)
         Resume ExitSub
     End Sub

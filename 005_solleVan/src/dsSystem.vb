@@ -588,11 +588,11 @@ ErrCont:
 			Exit Property
 
 ContinuousHoursErr:
-			Err.Raise(Err.Number, Err.Source & "dsSystem.ContinuousHoursToKeep", Err.Description)
 			If Not recContinuous Is Nothing Then
 				recContinuous.Close()
 				recContinuous = Nothing
 			End If
+			Err.Raise(Err.Number, Err.Source & "dsSystem.ContinuousHoursToKeep", Err.Description)
 			Resume ErrCont
 
 		End Get
@@ -800,6 +800,7 @@ ErrCont:
 
 GetServerTimeGMTErr:
 			RetVal = "ERROR"
+			If Not recAdo Is Nothing Then recAdo.Close()
 			Err.Raise(mobjMyConnection.ErrorNumber, mobjMyConnection.ErrorSource & "->dsSystem.ServerTimeGMT", mobjMyConnection.ErrorDescription)
 			Resume ErrCont
 
@@ -1668,11 +1669,11 @@ GetServerNameErr:
 		Exit Sub
 
 ReadDefaultImageSizeErr:
-		Err.Raise(Err.Number, Err.Source & "->solleVan.ReadDefaultImageSize", Err.Description)
 		If Not recDefImageSize Is Nothing Then
 			recDefImageSize.Close()
 			recDefImageSize = Nothing
 		End If
+		Err.Raise(Err.Number, Err.Source & "->solleVan.ReadDefaultImageSize", Err.Description)
 
 	End Sub
 
@@ -1843,6 +1844,7 @@ ErrCont:
 		Exit Sub
 
 GetStorageOptionsErr:
+		If Not recStorage Is Nothing Then recStorage.Close()
 		Err.Raise(Err.Number, Err.Source & "->GetStorageOptions", Err.Description)
 		Resume ErrCont
 		Resume
@@ -2586,6 +2588,7 @@ ErrCont:
 		Exit Function
 
 HasSystemMessagesErr:
+		If Not recTmp Is Nothing Then recTmp.Close()
 		Err.Raise(Err.Number, Err.Source, Err.Description)
 		Resume ErrCont
 
@@ -2635,6 +2638,7 @@ ErrCont:
 		Exit Function
 
 RecordedVideoSummaryErr:
+		If Not objRs Is Nothing Then objRs.Close()
 		Err.Raise(Err.Number, Err.Source, Err.Description)
 		Resume ErrCont
 
@@ -2962,6 +2966,7 @@ ErrCont:
 		Exit Function
 
 GetVideoFilesErr:
+		If Not recTmp Is Nothing Then recTmp.Close()
 		Err.Raise(Err.Number, Err.Source, Err.Description)
 		Resume ErrCont
 

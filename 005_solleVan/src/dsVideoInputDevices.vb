@@ -330,6 +330,7 @@ ErrorHandlerExit:
 		End If
 		Exit Function
 ErrorHandler: 
+		If Not objRS Is Nothing Then objRS.Close()
 		Err.Raise(Err.Number, Err.Source & "->dsVideoInputDevices.CameraEnable2Exists", Err.Description)
 		Resume ErrorHandlerExit
 	End Function

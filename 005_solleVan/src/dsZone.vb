@@ -809,6 +809,7 @@ ObjectCleanup:
 
            Exit Function
 Trap:
+           If Not rstEvents Is Nothing Then rstEvents.Close()
            Err.Raise(Err.Number, Err.Source, Err.Description)
            Resume ObjectCleanup
        End Function
@@ -1333,6 +1334,7 @@ ObjectCleanup:
 
            Exit Sub
 SubTrap:
+           If Not rstZone Is Nothing Then rstZone.Close()
            Err.Raise(Err.Number, Err.Source, Err.Description)
            Resume ObjectCleanup
        End Sub
@@ -1375,6 +1377,7 @@ ObjectCleanup:
 
            Exit Sub
 SubTrap:
+           If Not rstZoneSchedule Is Nothing Then rstZoneSchedule.Close()
            Err.Raise(Err.Number, Err.Source, Err.Description)
            Resume ObjectCleanup
        End Sub
@@ -1514,6 +1517,7 @@ ObjectCleanup:
            Exit Function
 Trap:
            ReturnVal = False
+           If Not rstVidMotionCameras Is Nothing Then rstVidMotionCameras.Close()
            Err.Raise(Err.Number, Err.Source, Err.Description)
            Resume ObjectCleanup
        End Function
@@ -1570,6 +1574,7 @@ ObjectCleanup:
            Exit Function
 Trap:
            ReturnVal = False
+           If Not rstVidLossCameras Is Nothing Then rstVidLossCameras.Close()
            Err.Raise(Err.Number, Err.Source, Err.Description)
            Resume ObjectCleanup
        End Function
@@ -1639,6 +1644,7 @@ ObjectCleanup:
 
 Trap:
            ReturnVal = False
+           If Not rstCameras Is Nothing Then rstCameras.Close()
            Err.Raise(Err.Number, Err.Source, Err.Description)
            Resume ObjectCleanup
        End Function
@@ -1966,6 +1972,7 @@ ObjectCleanup:
 
 Trap:
            ReturnVal = False
+           If Not rstZoneSchedule Is Nothing Then rstZoneSchedule.Close()
            Err.Raise(Err.Number, Err.Source, Err.Description)
            Resume ObjectCleanup
 
