@@ -302,7 +302,7 @@ ErrorHandler:
 		
 		DatabaseVersionCheck = False
 		szCheckDBVersion = DatabaseVersion()
-		DatabaseVersionCheck = DBVersionCheck(szCheckDBVersion, CheckVersion)
+		DatabaseVersionCheck = dalteVia.modMain.DBVersionCheck(szCheckDBVersion, CheckVersion)
 		
 		Exit Function
 ErrorProc: 
