@@ -79,6 +79,10 @@ Public Class DalteViaTests
         Assert.False(IPAddressIsValid("192.168.1"))
         Assert.False(IPAddressIsValid("192.168.1.256"))
         Assert.False(IPAddressIsValid("a.b.c.d"))
+        Assert.False(IPAddressIsValid("10.0.0.70000"))
+        ' Versions are compared part by part.
+        Assert.True(DBVersionCheck("2.3", "2.2.2"))
+        Assert.False(DBVersionCheck("2.0.0", "2.0.1"))
         Assert.Equal("it''s", FixQuotes("it's"))
 
         Dim connection As New clsMyConnection

@@ -76,6 +76,26 @@ Public Class SolleVanTests
     End Sub
 
     <Fact>
+    Public Sub Lists_KeepTheirEntriesAndNames()
+        Dim exempt As New dsThrottleExemptIPs
+        exempt.AddAddress("10.0.0.1")
+        exempt.AddAddress("10.0.0.2")
+        exempt.UpdateAddress("10.0.0.1", "10.0.0.3")
+        Assert.True(exempt.AddressExists("10.0.0.3"))
+        Assert.False(exempt.AddressExists("10.0.0.1"))
+        ' A new address that another entry holds leaves both entries as they were.
+        exempt.UpdateAddress("10.0.0.3", "10.0.0.2")
+        Assert.True(exempt.AddressExists("10.0.0.3"))
+        Assert.True(exempt.AddressExists("10.0.0.2"))
+
+        ' Zero-based input 39 is channel 40: board 2, camera 8. With no boards loaded the name is
+        ' the device id.
+        Assert.Equal("0BRD2CAM08", New dsComputer().GetCameraNameByInput(39, True))
+        Assert.Equal("0BRD1CAM32", New dsComputer().GetCameraNameByInput(32, False))
+        Assert.Equal("", New dsIPCamera().PortName)
+    End Sub
+
+    <Fact>
     Public Sub Connection_ConvertsTablesAndCommands()
         Dim table As New DataTable
         table.Columns.Add("Name", GetType(String))
@@ -134,12 +154,15 @@ Public Class SolleVanTests
         Microsoft.Win32.Registry.SetValue(Settings, "ColorBackground", 255)
         Microsoft.Win32.Registry.SetValue(Settings, "ClientMultiInst", 1)
         Microsoft.Win32.Registry.SetValue(Settings, "ClientResolution", 77)
+        Microsoft.Win32.Registry.SetValue(Settings, "RecordedGraph", 0)
 
         Dim environment As New dsEnvironment
         environment.PopulateEnvironment_Registry()
         Assert.Equal(255, environment.ColorBackGround)
         Assert.True(environment.ClientMultiInst)
         Assert.Equal(dsEnvironment.dsClientResolution.dsClient1024x768, environment.ClientResolution)
+        ' With no RecordedGraphInUse value, the stored graph is read and kept.
+        Assert.Equal(dsEnvironment.enumVideoMethod.dsVideoRVCTL, environment.RecordedVideoDisplayMethod)
 
         environment.ResetColorsToDefaults()
         Assert.Equal(&HC0C0C0, environment.ColorBackGround)
