@@ -394,40 +394,10 @@ Public Module modMain
     Public Function DBVersionCheck(ByVal CurrentVersion As String, ByVal CheckVersion As String) As Boolean
         On Error GoTo PROC_ERR
 
-        Dim CurrentVersionNum As Long
-        Dim CheckVersionNum As Long
-        Dim CurrentVersionString As String
-        Dim CheckVersionString As String
-        Dim iLoop As Short
-
-        CurrentVersionString = ""
-        CheckVersionString = ""
         ' A blank version on either side returns False.
         If Trim(CurrentVersion) = "" Or Trim(CheckVersion) = "" Then
             DBVersionCheck = False
             Exit Function
-        End If
-
-        For iLoop = 1 To Len(CurrentVersion)
-            If Mid(CurrentVersion, iLoop, 1) <> "." And IsNumeric(Mid(CurrentVersion, iLoop, 1)) Then
-                CurrentVersionString = CurrentVersionString & Mid(CurrentVersion, iLoop, 1)
-            End If
-        Next iLoop
-        ' A string with no digits leaves an empty string, which counts as 0.
-        If IsNumeric(CurrentVersionString) Then
-            CurrentVersionNum = CLng(CurrentVersionString)
-        Else
-            CurrentVersionNum = 0
-        End If
-        For iLoop = 1 To Len(CheckVersion)
-            If Mid(CheckVersion, iLoop, 1) <> "." And IsNumeric(Mid(CheckVersion, iLoop, 1)) Then
-                CheckVersionString = CheckVersionString & Mid(CheckVersion, iLoop, 1)
-            End If
-        Next iLoop
-        If IsNumeric(CheckVersionString) Then
-            CheckVersionNum = CLng(CheckVersionString)
-        Else
-            CheckVersionNum = 0
         End If
 
         DBVersionCheck = VersionPartsAtLeast(CurrentVersion, CheckVersion)
