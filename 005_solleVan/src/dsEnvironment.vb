@@ -1390,7 +1390,6 @@ HTML_Launch_Error:
     Private Function GetNewerFile(ByVal TestFileName As String, ByVal CurrentFileName As String) As String
 
         Dim i As Short
-        Dim iVer As Integer
         Dim sVer As String
         Dim sChar As String
         Dim fInfo As ZalnoLin.dsFileInfo
@@ -1399,7 +1398,6 @@ HTML_Launch_Error:
         GetNewerFile = ""
         fInfo = New ZalnoLin.dsFileInfo
 
-        iVer = 0
         If CurrentFileName <> "" Then
             fInfo.FullFileName = CurrentFileName
             If fInfo.FileExists() Then
@@ -1431,7 +1429,7 @@ HTML_Launch_Error:
                         End If
                     Next
                     If IsNumeric(sVer) Then
-                        If CompareVersions(sChar, sCurVer) > 0 Then
+                        If Not dalteVia.modMain.DBVersionCheck(sCurVer, sChar) Then
                             GetNewerFile = TestFileName
                         End If
                     End If
@@ -1440,26 +1438,6 @@ HTML_Launch_Error:
         End If
         fInfo = Nothing
 
-    End Function
-
-    ''' <summary>
-    ''' Compares dotted versions segment by segment as digit strings. Positive when sA is higher.
-    ''' </summary>
-    Private Function CompareVersions(ByVal sA As String, ByVal sB As String) As Integer
-        Dim aA() As String = sA.Split("."c)
-        Dim aB() As String = sB.Split("."c)
-        Dim i As Integer
-        Dim sX As String
-        Dim sY As String
-        For i = 0 To Math.Max(aA.Length, aB.Length) - 1
-            sX = ""
-            sY = ""
-            If i < aA.Length Then sX = aA(i).Trim().TrimStart("0"c)
-            If i < aB.Length Then sY = aB(i).Trim().TrimStart("0"c)
-            If sX.Length <> sY.Length Then Return sX.Length.CompareTo(sY.Length)
-            If sX <> sY Then Return String.CompareOrdinal(sX, sY)
-        Next
-        Return 0
     End Function
 
     ''' <summary>
