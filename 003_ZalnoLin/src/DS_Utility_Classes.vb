@@ -305,7 +305,7 @@ Public Class cFileUtil
         Dim lngSource, lngDest As Short
         Dim lngCount As Integer
         Dim strBuff As New VB6.FixedLengthString(4096)
-        Dim strMysteryVariable As String
+        Dim strLastBlock As String
 
         On Error GoTo ErrorHandlingCopyFile
 
@@ -324,8 +324,8 @@ Public Class cFileUtil
         lngCount = LOF(lngSource) Mod 4096
         If lngCount > 0 Then
             FileGet(lngSource, strBuff.Value)
-            strMysteryVariable = Left(strBuff.Value, lngCount)
-            FilePut(lngDest, strMysteryVariable)
+            strLastBlock = Left(strBuff.Value, lngCount)
+            FilePut(lngDest, strLastBlock)
         End If
 
         FileClose(lngSource)
