@@ -82,7 +82,8 @@ CleanUp:
         End If
         Exit Sub
 ErrHandler:
-        ' Closes the recordset, then passes the error to the caller with its original number, source and description.
+        ' Closes the recordset, then passes the error to the caller with its original number,
+        ' source and description.
         Dim lErrNumber As Integer = Err.Number
         Dim sErrSource As String = Err.Source
         Dim sErrDescription As String = Err.Description

@@ -362,7 +362,8 @@ ErrorHandler:
             Exit Sub
         End If
 
-        ' The work recordset is rebuilt only on the first sort, after a tape is saved, or when a tape has unsaved edits.
+        ' The work recordset is rebuilt only on the first sort, after a tape is saved, or when a
+        ' tape has unsaved edits.
         ' Otherwise the rows from the last rebuild are re-sorted as they are and no tape values
         ' are read again.
         If mrecSortWork Is Nothing Or Changed() Then
