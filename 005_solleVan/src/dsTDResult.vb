@@ -132,8 +132,7 @@ Public Class dsTDResult
             lDaylightBias = (marrResults([Index]).StopDaylightBias)
         End If
 
-        udtMungeTime.HiValue = System.BitConverter.ToInt32(System.BitConverter.GetBytes(Decimal.ToOACurrency(udtCurr.Value)), 4)
-        udtMungeTime.LoValue = System.BitConverter.ToInt32(System.BitConverter.GetBytes(Decimal.ToOACurrency(udtCurr.Value)), 0)
+        udtMungeTime = ConvertCurrencyToFileTime(udtCurr.Value)
 
         'Note that the time zone bias for day light saving is handled automatically
         lDaylightBias = lDaylightBias + marrResults([Index]).TimeZoneBias
@@ -209,8 +208,7 @@ Public Class dsTDResult
 			lDaylightBias = (marrResults([Index]).StopDaylightBias)
 		End If
 		
-		udtMungeTime.HiValue = System.BitConverter.ToInt32(System.BitConverter.GetBytes(Decimal.ToOACurrency(udtCurr.Value)), 4)
-		udtMungeTime.LoValue = System.BitConverter.ToInt32(System.BitConverter.GetBytes(Decimal.ToOACurrency(udtCurr.Value)), 0)
+		udtMungeTime = ConvertCurrencyToFileTime(udtCurr.Value)
 		
 		'Note that the time zone bias for day light saving is handled automatically
 		lDaylightBias = lDaylightBias + marrResults([Index]).TimeZoneBias

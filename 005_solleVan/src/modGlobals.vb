@@ -179,4 +179,13 @@ Module modGlobals
         ConvertFileTimeToCurrency = CDec((CLng(HighValue) << 32) Or (CLng(LowValue) And &HFFFFFFFFL)) / 10000D
     End Function
 
+    ''' <summary>
+    ''' The reverse of ConvertFileTimeToCurrency: the high and low halves of the FILETIME.
+    ''' </summary>
+    Public Function ConvertCurrencyToFileTime(ByVal Value As Decimal) As Munge2Long
+        Dim bTime() As Byte = System.BitConverter.GetBytes(Decimal.ToOACurrency(Value))
+        ConvertCurrencyToFileTime.HiValue = System.BitConverter.ToInt32(bTime, 4)
+        ConvertCurrencyToFileTime.LoValue = System.BitConverter.ToInt32(bTime, 0)
+    End Function
+
 End Module
