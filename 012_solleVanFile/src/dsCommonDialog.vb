@@ -151,7 +151,6 @@ Friend Class dsCommonDialog
 	Private Declare Function GlobalFree Lib "KERNEL32" (ByVal hMem As Integer) As Integer
 	Private Declare Function GlobalLock Lib "KERNEL32" (ByVal hMem As Integer) As Integer
 	Private Declare Function GlobalUnlock Lib "KERNEL32" (ByVal hMem As Integer) As Integer
-	Private Declare Sub CopyMemory Lib "KERNEL32" Alias "RtlMoveMemory" (ByRef hpvDest As Object, ByRef hpvSource As Object, ByVal cbCopy As Integer)
 	
 	
 	
