@@ -394,13 +394,28 @@ Public Module modMain
     Public Function DBVersionCheck(ByVal CurrentVersion As String, ByVal CheckVersion As String) As Boolean
         On Error GoTo PROC_ERR
 
+        Dim CurrentParts() As String
+        Dim CheckParts() As String
+        Dim iPart As Integer
+        Dim CurrentPart As Long
+        Dim CheckPart As Long
+
         ' A blank version on either side returns False.
         If Trim(CurrentVersion) = "" Or Trim(CheckVersion) = "" Then
             DBVersionCheck = False
             Exit Function
         End If
 
-        DBVersionCheck = VersionPartsAtLeast(CurrentVersion, CheckVersion)
+        CurrentParts = Split(CurrentVersion, ".")
+        CheckParts = Split(CheckVersion, ".")
+        For iPart = 0 To Max(UBound(CurrentParts), UBound(CheckParts))
+            CurrentPart = 0
+            CheckPart = 0
+            If iPart <= UBound(CurrentParts) Then CurrentPart = VersionPartValue(CurrentParts(iPart))
+            If iPart <= UBound(CheckParts) Then CheckPart = VersionPartValue(CheckParts(iPart))
+            If CurrentPart <> CheckPart Then Return CurrentPart > CheckPart
+        Next iPart
+        DBVersionCheck = True
         Exit Function
 
 ' Any error, such as more digits than a Long can hold, ends here and returns the default False.
@@ -409,21 +424,6 @@ PROC_ERR:
 
         Exit Function
 
-    End Function
-    Private Function VersionPartsAtLeast(ByVal CurrentVersion As String, ByVal CheckVersion As String) As Boolean
-        Dim CurrentParts() As String = Split(CurrentVersion, ".")
-        Dim CheckParts() As String = Split(CheckVersion, ".")
-        Dim iPart As Integer
-        Dim CurrentPart As Long
-        Dim CheckPart As Long
-        For iPart = 0 To Max(UBound(CurrentParts), UBound(CheckParts))
-            CurrentPart = 0
-            CheckPart = 0
-            If iPart <= UBound(CurrentParts) Then CurrentPart = VersionPartValue(CurrentParts(iPart))
-            If iPart <= UBound(CheckParts) Then CheckPart = VersionPartValue(CheckParts(iPart))
-            If CurrentPart <> CheckPart Then Return CurrentPart > CheckPart
-        Next iPart
-        Return True
     End Function
     Private Function VersionPartValue(ByVal Part As String) As Long
         Dim Digits As String = ""
