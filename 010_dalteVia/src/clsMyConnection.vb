@@ -577,20 +577,24 @@ ExitFunctionError:
 
     Public Function GetDataSetFromSQL(astrSQL As String, Optional ByRef UseExistingConnection As Boolean = False) As DataSet
 
-        ' The mutex is held across the open, the fill and the release. GetDataSet is passed True
-        ' so that it leaves the connection open, and this method then closes it itself when it
-        ' opened it.
+        ' The mutex is held across the open and the fill, and released even when either throws.
+        ' GetDataSet is passed True so that it leaves the connection open, and this method then
+        ' closes it itself when it opened it.
         SQLMutex.WaitOne()
 
-        If Not UseExistingConnection Then
-            OpenConnection()
-        End If
+        Dim retVal As DataSet
+        Try
+            If Not UseExistingConnection Then
+                OpenConnection()
+            End If
 
-        Dim cmd As New System.Data.SqlClient.SqlCommand(astrSQL, mcnConnection)
-        cmd.CommandType = CommandType.Text
+            Dim cmd As New System.Data.SqlClient.SqlCommand(astrSQL, mcnConnection)
+            cmd.CommandType = CommandType.Text
 
-        Dim retVal = GetDataSet(cmd, True)
-        SQLMutex.ReleaseMutex()
+            retVal = GetDataSet(cmd, True)
+        Finally
+            SQLMutex.ReleaseMutex()
+        End Try
         If Not UseExistingConnection Then
             Me.CloseConnection()
         End If
@@ -702,6 +706,7 @@ ExitFunctionError:
 
         Dim mblnInternalOpen As Boolean
         Dim mcmdSqlCommand As System.Data.SqlClient.SqlCommand
+        Dim blnMutexTaken As Boolean
         mcmdSqlCommand = BuildSqlCommand(acmdCommand)
 
 
@@ -712,10 +717,12 @@ ExitFunctionError:
         If Not UseExistingConnection Then
             If OpenConnection() Then
                 SQLMutex.WaitOne()
+                blnMutexTaken = True
                 mcmdSqlCommand.ExecuteNonQuery()
                 SQLMutex.ReleaseMutex()
+                blnMutexTaken = False
                 ' A failure while closing after a successful command is ignored, so it does not
-                ' reach the error handler, which would release the mutex a second time.
+                ' reach the error handler.
                 On Error Resume Next
                 mblnInternalOpen = CloseConnection()
 
@@ -730,11 +737,12 @@ ExitFunction:
         Exit Sub
 ExitFunctionError:
         ' Resume re-runs the failing statement while the description is exactly "Timeout expired".
-        ' Any other error releases the mutex and is re-raised with a mapped number.
+        ' Any other error releases the mutex, if it was taken, and is re-raised with a mapped
+        ' number.
         If Err.Description = "Timeout expired" Then
             Resume
         End If
-        SQLMutex.ReleaseMutex()
+        If blnMutexTaken Then SQLMutex.ReleaseMutex()
         msErrorString = Err.Description
         msErrorSource = Err.Source
         Select Case Err.Number

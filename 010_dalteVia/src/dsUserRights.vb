@@ -427,21 +427,17 @@ PROC_ERR:
 
                     If LCase(str) <> "dbo" Then
                         ' InStr also matches inside longer names, so a hit is checked against the
-                        ' ';' before it. With list "ann;bob", "bob" is found at 5 after a ';' and
-                        ' 5+3 >= 7, so it counts as listed; "nn" is found at 2 after 'a', the next
-                        ' search from 3 finds nothing, so "nn" is added.
+                        ' ';' before it and the ';' or end after it. With list "ann;bob", "bob" is
+                        ' found at 5 after a ';' and 5+3 > 7, so it counts as listed; "nn" is found
+                        ' at 2 after 'a', the next search from 3 finds nothing, so "nn" is added.
                         userconfirmed = (InStr(UserList, str) <> 0)
                         If userconfirmed Then
                             If InStr(UserList, str) > 1 Then
                                 doneconfirm = True
                                 loc = InStr(UserList, str)
                                 Do While doneconfirm
-                                    If Mid$(UserList, loc - 1, 1) = ";" Then
-                                        If loc + Len(str) >= Len(UserList) Then
-                                            doneconfirm = False
-                                        ElseIf Mid$(UserList, loc + Len(str), 1) = ";" Then
-                                            doneconfirm = False
-                                        End If
+                                    If Mid$(UserList, loc - 1, 1) = ";" And (loc + Len(str) > Len(UserList) Or Mid$(UserList, loc + Len(str), 1) = ";") Then
+                                        doneconfirm = False
                                     Else
                                         If loc + 1 > Len(UserList) Then
                                             doneconfirm = False

@@ -101,6 +101,11 @@ Public Class DalteViaTests
             command.CommandText = "SELECT 1"
             Dim failure As Exception = Assert.ThrowsAny(Of Exception)(Sub() connection.GetRecordset(command, False))
             Assert.Contains("ControlPointCache.xml", failure.Message)
+            ' A failed open neither keeps the connections' lock nor releases one it never took.
+            failure = Assert.ThrowsAny(Of Exception)(Sub() connection.ExecCommandNoReturnVal(command, False))
+            Assert.Contains("ControlPointCache.xml", failure.Message)
+            Assert.ThrowsAny(Of Exception)(Function() connection.GetDataSetFromSQL("SELECT 1"))
+            Assert.True(System.Threading.Tasks.Task.Run(Sub() Assert.ThrowsAny(Of Exception)(Function() connection.GetDataSetFromSQL("SELECT 1"))).Wait(5000))
             Directory.CreateDirectory(cacheDir)
             System.IO.File.WriteAllText(cacheFile, "<Cache><Systems><System><IpAddress>10.1.1.5</IpAddress><SQLPort>1435</SQLPort></System></Systems></Cache>")
         End If
