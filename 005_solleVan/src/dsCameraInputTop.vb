@@ -730,8 +730,8 @@ ErrorHandler:
 						
 						' Every row with a non-empty name replaces mobjInputDetail, so with
 						' several such rows the last one wins. With no such row, mobjInputDetail
-						' keeps its previous value, which is Nothing on the first load, and the
-						' snapshot and schedule queries below depend on it.
+						' keeps its previous value. On the first load that is Nothing, and the
+						' snapshot and schedule queries below then start from an empty detail.
 						If sTemp <> "" Then
 							
 							'It is possible for the table to have unused rows, so filter out any
@@ -1152,6 +1152,7 @@ ErrorHandler:
 			
 			' The snapshot is rebuilt from the loaded detail. DetailChanged and UndoChanges
 			' compare against it until the next save or load.
+			If mobjInputDetail Is Nothing Then mobjInputDetail = New dsCameraInput
 			mobjInputDetailCopy = New dsCameraInput
 			CopyCamera(mobjInputDetail, mobjInputDetailCopy)
 			

@@ -185,7 +185,7 @@ PROC_ERR:
         End Get
     End Property
 
-    Public ReadOnly Property Item(ByVal vntIndexKey As Object) As dsCOMPort
+    Public ReadOnly Property Item(ByVal vntIndexKey As Object) As dsCompressionType
         Get
             'Used when referencing an element in the collection
             'vntIndexKey is S referenced as Atringan

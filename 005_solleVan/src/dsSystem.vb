@@ -247,7 +247,7 @@ Option Explicit On
 	Public Function CountMJPEGCameras() As Short
 		Dim shCount As Short
 		shCount = Me.ActiveCameras.NumCamerasForCompressionType(ctNames.ctMJpeg)
-		shCount = Me.IPCameras.NumCamerasForCompressionType(ctNames.ctMJpeg)
+		shCount = shCount + Me.IPCameras.NumCamerasForCompressionType(ctNames.ctMJpeg)
 		CountMJPEGCameras = shCount
 	End Function
 

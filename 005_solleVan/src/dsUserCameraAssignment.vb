@@ -500,6 +500,7 @@ ErrHandler:
                     End If
 
                     blnSuccess = mobjMyConnection.ExecSQLFull(SQL, False)
+                    If Not blnSuccess Then SomeFailed = True
 
                 Else
 
@@ -535,9 +536,12 @@ ErrHandler:
                     End If
 
                     ' Closed whether or not the delete and inserts succeeded.
+                    If Not blnSuccess Then SomeFailed = True
                     blnSuccess = mobjMyConnection.CloseConnection()
 
                 End If
+                ' A failed statement is raised with the connection's error, once it is closed.
+                If SomeFailed Then Err.Raise(100, "", "Error saving the cameras of " & mvarUserID & vbNewLine & mobjMyConnection.ErrorDescription)
             End If
         End If
 

@@ -32,13 +32,13 @@ Public Class dsUserRightDbRoles
         End Get
     End Property
 
-    Default Public ReadOnly Property Item(ByVal vntIndexKey As Object) As dsCameraOSDSettingsNew
+    Default Public ReadOnly Property Item(ByVal vntIndexKey As Object) As dsUserRightDBRole
         Get
             ' Used when referencing an element in the collection.
             ' vntIndexKey contains either the Index or Key to the collection,
             ' this is why it is declared as a Variant
             ' Syntax: Set foo = x.Item(xyz) or Set foo = x.Item(5)
-            Item = CType(_roles.Item(vntIndexKey), dsCameraOSDSettingsNew)
+            Item = CType(_roles.Item(vntIndexKey), dsUserRightDBRole)
         End Get
     End Property
 

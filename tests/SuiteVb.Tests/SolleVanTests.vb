@@ -93,6 +93,10 @@ Public Class SolleVanTests
         Assert.Equal("0BRD2CAM08", New dsComputer().GetCameraNameByInput(39, True))
         Assert.Equal("0BRD1CAM32", New dsComputer().GetCameraNameByInput(32, False))
         Assert.Equal("", New dsIPCamera().PortName)
+
+        Dim roles As New dsUserRightDbRoles
+        roles.AddMemberDbRole(" ann ", "PTZ Admin")
+        Assert.Equal("ann", roles(1).MemberName)
     End Sub
 
     <Fact>
