@@ -34,7 +34,7 @@ namespace Suite.Tests
             using (var manager = new TelviRexCamera.Camera(60001, "SM"))
             {
                 manager.AddDevice("uuid:cam-1", "Camera", 1, new Dictionary<string, string> { { "SYS_UpnpFriendlyName", "Lobby" }, { "CameraNumber", "1" } });
-                manager.AddDevice("uuid:cam-2", "Camera", 2, new Dictionary<string, string> { { "friendlyName", "Yard" }, { "SYS_UpnpFriendlyName", "cam2" }, { "CameraNumber", "2" } });
+                var yard = manager.AddDevice("uuid:cam-2", "Camera", 2, new Dictionary<string, string> { { "friendlyName", "Yard" }, { "SYS_UpnpFriendlyName", "cam2" }, { "CameraNumber", "2" } });
                 manager.AddDevice("uuid:cam-3", "Camera", 3, new Dictionary<string, string> { { "SYS_UpnpFriendlyName", "Lobby" }, { "CameraNumber", "3" } });
                 manager.AddDevice("uuid:enc-1", "Encoder", 1, new Dictionary<string, string> { { "SYS_UpnpFriendlyName", "Encoder" } });
 
@@ -58,6 +58,14 @@ namespace Suite.Tests
                 Assert.Equal("uuid:cam-3", loaded.GetCamNumberUDN("3"));
                 Assert.Equal("uuid:cam-2", loaded.GetFriendlyUDN("Yard"));
                 Assert.Equal("2", loaded.GetDeviceAttrs("uuid:cam-2")["channelNumber"]);
+
+                // A refresh updates the devices already known.
+                yard.State = "2";
+                registry.RefreshDevices();
+                Assert.Equal("2", registry.GetDeviceAttrs("uuid:cam-2")["state"]);
+                // A caller's own query is asked once for each type.
+                registry.InitDevices(new UpnpDvcQuery { dvcTypeQueryStrs = new DvcTypeQueryStrs { item = new DvcTypeItem() } });
+                Assert.Equal("Encoder", registry.GetDeviceAttrs("uuid:enc-1")["type"]);
             }
         }
 
@@ -98,6 +106,11 @@ namespace Suite.Tests
                 ptz.SetVelocity(0.5, 1.0);
                 rotation = head.Kept("velocity").Element("rotation");
                 Assert.Equal(new[] { "4000", "2000" }, new[] { (string)rotation.Element("x"), (string)rotation.Element("y") });
+                // Limits either side of 0: 0 % stops, and -50 % is half the speed the other way.
+                ptz.SetVelocityLimits(new VelocityLimits { rotation = new AxisLimits { xMin = -8000, xMax = 8000, xMaxSpecified = true, yMin = -2000, yMax = 2000, yMaxSpecified = true } });
+                ptz.SetVelocity(0, -0.5);
+                rotation = head.Kept("velocity").Element("rotation");
+                Assert.Equal(new[] { "0", "-1000" }, new[] { (string)rotation.Element("x"), (string)rotation.Element("y") });
 
                 Assert.Equal(0, ptz.GetPosition().rotation.y);
                 ptz.SetPosition(new Velocity { rotation = new Xyz { x = 10, xSpecified = true, y = 20, ySpecified = true } });

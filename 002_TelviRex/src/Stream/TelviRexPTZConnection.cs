@@ -272,7 +272,8 @@ namespace TelviRex.Stream
             // SetVelocity reads the cached limits, which may be up to 15 minutes old.
             VelocityLimits limits = GetSavedVelocityLimits();
 
-            // The clamp keeps the scaled speed inside the device's limits.
+            // The clamp keeps the scaled speed inside the device's limits: 0 stops, and -100 % and
+            // 100 % give the full speed either way.
             if (panPercent > 1.0) panPercent = 1.0;
             else if (panPercent < -1.0) panPercent = -1.0;
 
@@ -283,8 +284,8 @@ namespace TelviRex.Stream
             {
                 rotation = new Xyz()
                 {
-                    x = (int)(limits.rotation.xMin + (limits.rotation.xMax - limits.rotation.xMin) * panPercent).Value,
-                    y = (int)(limits.rotation.yMin + (limits.rotation.yMax - limits.rotation.yMin) * tiltPercent).Value,
+                    x = (int)(limits.rotation.xMax * panPercent).Value,
+                    y = (int)(limits.rotation.yMax * tiltPercent).Value,
                     xSpecified = true,
                     ySpecified = true,
                     zSpecified = false

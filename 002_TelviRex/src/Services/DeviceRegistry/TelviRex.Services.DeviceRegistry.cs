@@ -376,6 +376,7 @@ namespace TelviRex.Services.DeviceRegistry {
             String respSeqNum = "0";
             foreach (String devType in devices) {
                 try {
+                    theDvcQuery.dvcTypeQueryStrs.item.str = deviceUrnPrefix + devType + deviceUrnPostfix;
                     GetAllDevices(theDvcQuery, devType, respSeqNum);
                 } catch (Exception e) {
                     DebugUtility.WriteLine(e.Message);
@@ -460,6 +461,7 @@ namespace TelviRex.Services.DeviceRegistry {
                         friendlyNameTable.Clear();
                         InitDevices();
                     }
+                    theDvcQuery.dvcTypeQueryStrs.item.str = deviceUrnPrefix + devType + deviceUrnPostfix;
                     GetAllDevices(theDvcQuery, devType, (String)udnTable[seqNumElement]);
                 } catch (Exception e) {
                     DebugUtility.WriteLine(e.Message);
@@ -565,6 +567,13 @@ namespace TelviRex.Services.DeviceRegistry {
                                     }
 
                                     try {
+                                        // A device already in the table keeps its entry and names;
+                                        // the refresh only replaces the values it brings.
+                                        if (udnTable[pageItem.udn] is System.Collections.Hashtable known) {
+                                            foreach (System.Collections.DictionaryEntry entry in tempHashtable)
+                                                known[entry.Key] = entry.Value;
+                                            continue;
+                                        }
                                         udnTable.Add(pageItem.udn, tempHashtable);
 
                                         if (tempHashtable.Contains(friendlyNameElement))
