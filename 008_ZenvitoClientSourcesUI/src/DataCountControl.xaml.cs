@@ -331,10 +331,10 @@ namespace Zenvito.Client.Sources.UI
                 DataCountItem item = new DataCountItem();
                 item.RenderInfo = info;
                 // Assigning the control's range triggers a re-render unless the info already
-                // carries this same instance.
-                item.TimeRange = TimeRange;
-
+                // carries this same instance. The item is listed first, so the Add and Remove
+                // that the re-render calls back see it re-rendering and leave it one row.
                 Items.Add(item);
+                item.TimeRange = TimeRange;
             }
         }
 

@@ -35,11 +35,9 @@ namespace Zenvito.Client.Sources.UI
             get { return _renderInfo; }
             set
             {
-                // Handlers are unhooked from the old render target only when the value differs,
-                // yet Initialize always runs, so setting the same value again hooks the mouse
-                // handlers a second time.
-                if (!Equals(RenderInfo, value))
-                    Unitialize();
+                // Handlers are unhooked from the old render target before Initialize hooks them
+                // again, also when the same value is set again, so each is hooked once.
+                Unitialize();
                 _renderInfo = value;
                 // Initialize leaves Enabled false, so painting stays off after every assignment
                 // until Enabled is set again.
@@ -435,8 +433,8 @@ namespace Zenvito.Client.Sources.UI
         public bool GetMotionMask(out int columns, out int rows, out byte[] mask)
         {
             IStreamRenderInfo info = RenderInfo;
-            // RenderInfo is not checked for null here, unlike the other members.
-            IVideoOverlay ov = info.VideoOverlay;
+            // Without a render info, as before one is set or after Dispose, there is no overlay.
+            IVideoOverlay ov = info?.VideoOverlay;
             if (ov != null)
             {
                 int c = 0;

@@ -84,6 +84,16 @@ namespace Suite.Tests
                 Assert.Equal(16 * 12, columns * rows);
                 Assert.Equal(new byte[] { 0, 0, 1, 1, 0 }, mask.Take(5));
                 Assert.Equal(4, changes);
+
+                // Set again, the same render info is hooked once: one press sets one cell.
+                control.RenderInfo = info;
+                control.Enabled = true;
+                target.Press(41, 1);
+                target.Release(41, 1);
+                Assert.True(info.VideoOverlay.GetMotionMask()[0]);
+                // Once disposed there is no mask to give.
+                control.Dispose();
+                Assert.False(control.GetMotionMask(out columns, out rows, out mask));
             }
         }
 
