@@ -193,14 +193,15 @@ namespace EquationEditor
                 eqn = new Equation(String.Empty);
             // Groups are built before clearing, so building finishes before the UI list changes.
             IEnumerable<EquationAndCondition> andList = NormalizeEquation(eqn);
-            // Clear raises a reset and each Add raises an add; each of these fires EquationChanged
-            // while _equation still holds the previous value.
+            // Clear raises a reset and each Add raises an add; each of these fires EquationChanged,
+            // which writes the groups into _equation, so it holds the new equation first and the
+            // previous one keeps its conditions.
+            _equation = eqn;
             _andList.Clear();
             foreach (EquationAndCondition and in andList)
             {
                 _andList.Add(and);
             }
-            _equation = eqn; 
         }
 
         private IEnumerable<EquationAndCondition> NormalizeEquation(Equation eqn)

@@ -1,5 +1,6 @@
 using System;
 using System.ComponentModel;
+using System.Linq;
 using System.Windows;
 using System.Windows.Threading;
 
@@ -41,15 +42,15 @@ namespace EquationEditor
             _equation = eqn;
 
             Operator = condition.Operator as LogicalOperator;
+            // Value is coerced against the property type and would be dropped to null if no
+            // property were set yet, so the last property operand is set before any value.
+            Property = condition.Operands.OfType<PropertyCondition>().LastOrDefault()?.Property;
             // Operands are matched by kind, not position, so a property and a value in either
             // order give the same result; a second operand of the same kind overwrites the first.
             foreach (var c in condition.Operands)
             {
                 if (c is PropertyCondition)
                 {
-                    // Setting Property first matters when it comes before the value, because Value
-                    // is coerced against the property type and would be dropped to null if no
-                    // property were set yet.
                     Property = (c as PropertyCondition).Property;
                 }
                 else if (c is LeafCondition)
