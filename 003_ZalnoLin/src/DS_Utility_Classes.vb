@@ -16,7 +16,7 @@ Public Class cGalriRixEncrypt
 
     Private WithEvents mclsEncrypt As clsCryptoFilterBox
     Private mclsFileUt As cFileUtil
-    Private mstrPassword As String
+    Private mstrPassword As String = ENCRYPT_PASSWORD
 
     ''' <summary>
     ''' Relays the progress event of the crypto filter unchanged.
@@ -81,10 +81,10 @@ Public Class cGalriRixEncrypt
         strEncBuff = mclsFileUt.GetFile(astrSourceFileName)
         With mclsEncrypt
             .InBuffer = strEncBuff
-            ' An empty key falls back to the built-in key. Callers that pass no key on either side
-            ' therefore share it.
+            ' An empty key falls back to the Password set on this object, else the built-in key.
+            ' Callers that pass no key on either side therefore share it.
             If Len(astrKey) = 0 Then
-                .Password = ENCRYPT_PASSWORD
+                .Password = mstrPassword
             Else
                 .Password = astrKey
             End If
@@ -182,7 +182,7 @@ ErrorHandlingEncryptFile:
         With mclsEncrypt
             .InBuffer = strEncBuff
             If Len(astrKey) = 0 Then
-                .Password = ENCRYPT_PASSWORD
+                .Password = mstrPassword
             Else
                 .Password = astrKey
             End If
@@ -247,7 +247,7 @@ ErrorHandlingEncryptFile:
         With mclsEncrypt
             .InBuffer = astrEncStr
             If Len(astrKey) = 0 Then
-                .Password = ENCRYPT_PASSWORD
+                .Password = mstrPassword
             Else
                 .Password = astrKey
             End If
