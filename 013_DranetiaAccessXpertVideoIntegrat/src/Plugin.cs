@@ -33,10 +33,9 @@ namespace Dranetia.AccessXpertVideoIntegration.Common
             System.Windows.Forms.Application.ThreadException += Application_ThreadException;
 
             string strDllPath = "C:\\ProgramData\\Feenics\\Plugins\\Dranetia";
-            // Replaces the whole process PATH with this one folder rather than appending to it, so
-            // native libraries are looked up there; any lookup that relied on the earlier PATH
-            // entries no longer finds them for the rest of the process.
-            Environment.SetEnvironmentVariable("PATH", strDllPath);
+            // Puts this folder in front of the process PATH, so native libraries are looked up
+            // there first and every earlier entry is still searched.
+            Environment.SetEnvironmentVariable("PATH", strDllPath + System.IO.Path.PathSeparator + Environment.GetEnvironmentVariable("PATH"));
 
         }
         #endregion Constructor
