@@ -614,6 +614,7 @@ L0:
 								aPivot = Add(strPivotName, lngPivotID, lngCameraId)
 								
 								aPivot.DwellTime = .Fields("DwellSeconds").Value
+								aPivot.PTZTourActive = .Fields("Active").Value
                             End If
 
                             If Not (aPivot Is Nothing) Then

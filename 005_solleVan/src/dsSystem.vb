@@ -2710,10 +2710,10 @@ RequestVideoTapeErr:
 		oDt.Columns.Add("To", Type.GetType("System.DateTime"))
 		oDt.Columns.Add("LocalOffset", Type.GetType("System.Int32"))
 
-		' LocalOffset is the local hour minus the UTC hour on this process's clock, not the server
-		' zone data in mMyTimeZoneInfo. Example: 13:00 local and 18:00 UTC give -5.
+		' LocalOffset is the local time minus the UTC time, in whole hours, on this process's clock,
+		' not the server zone data in mMyTimeZoneInfo. Example: 19:00 local and 00:00 UTC give -5.
 		Dim dtx As DateTime = DateTime.Now
-		values = {CDate(FromTime), CDate(ToTime), dtx.ToLocalTime.Hour - dtx.ToUniversalTime.Hour}
+		values = {CDate(FromTime), CDate(ToTime), (dtx.ToLocalTime - dtx.ToUniversalTime).Hours}
 		oDt.Rows.Add(values)
 
 		oDs.Tables.Add(oDt)
