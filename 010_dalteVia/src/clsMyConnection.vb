@@ -179,8 +179,9 @@ Finish:
         Dim existingServer As String = astrServerName
 
         If Not String.IsNullOrEmpty(sInstanceName) Then
-            astrServerName = astrServerName + msSQLPort + "\" + sInstanceName
+            astrServerName = astrServerName + "\" + sInstanceName
         End If
+        astrServerName = astrServerName + msSQLPort
 
         ' Errors raised before this point, including a cache-file failure, propagate unhandled.
         On Error GoTo ReportError
@@ -200,10 +201,10 @@ Finish:
             sCnStr.Password = msPassword
         Else
             sCnStr.IntegratedSecurity = True
-            ' Check for ip address if found then replace the existing connection string data source with instance name.
+            ' Check for ip address if found then replace that address in the data source with the loopback address.
             For i = 0 To _ipAddresses.Length - 1
                 If (_ipAddresses(i).ToString = existingServer) Then
-                    sCnStr.DataSource = "127.0.0.1\" + sInstanceName
+                    sCnStr.DataSource = "127.0.0.1" + astrServerName.Substring(existingServer.Length)
                     Exit For
                 End If
             Next
@@ -839,7 +840,7 @@ ExitFunctionError:
             Case -2147220588
                 Call Err.Raise(60071, Err.Source, Err.Description)
             Case Else
-                If Err.Number > -2147221504 Or Err.Number < -2147155968 Then
+                If Err.Number > -2147221504 And Err.Number < -2147155968 Then
                     mlErrorNumber = Err.Number - vbObjectError
                 Else
                     mlErrorNumber = Err.Number
@@ -1115,10 +1116,10 @@ ExitFunctionError:
 
             Case DataTypeEnum.adDBDate, DataTypeEnum.adFileTime : Return SqlDbType.DateTime
             Case DataTypeEnum.adDBTime : Return SqlDbType.Time
-            Case DataTypeEnum.adDBTimeStamp : Return SqlDbType.Timestamp
+            Case DataTypeEnum.adDBTimeStamp : Return SqlDbType.DateTime
             Case DataTypeEnum.adDecimal : Return SqlDbType.Decimal
 
-            Case DataTypeEnum.adDouble : Return SqlDbType.Real
+            Case DataTypeEnum.adDouble : Return SqlDbType.Float
             Case DataTypeEnum.adGuid : Return SqlDbType.UniqueIdentifier
             Case DataTypeEnum.adInteger, DataTypeEnum.adUnsignedInt : Return SqlDbType.Int
 
@@ -1128,7 +1129,7 @@ ExitFunctionError:
             Case DataTypeEnum.adLongVarWChar : Return SqlDbType.NText
             Case DataTypeEnum.adVarWChar : Return SqlDbType.NVarChar
             Case DataTypeEnum.adNumeric, DataTypeEnum.adVarNumeric
-                Return SqlDbType.Real
+                Return SqlDbType.Decimal
 
             Case DataTypeEnum.adSingle
                 Return SqlDbType.Float

@@ -183,12 +183,12 @@ ErrHand:
     Public Sub Remove(ByRef vntIndexKey As Object)
         If TypeOf mCol Is Collection Then
             If mCol.Contains(CStr(vntIndexKey)) Then
-                mCol.Remove(vntIndexKey)
+                mCol.Remove(CStr(vntIndexKey))
             End If
         End If
         If TypeOf mobjMyConnections Is Collection Then
             If mobjMyConnections.Contains(CStr(vntIndexKey)) Then
-                mobjMyConnections.Remove(vntIndexKey)
+                mobjMyConnections.Remove(CStr(vntIndexKey))
             End If
         End If
     End Sub
@@ -427,16 +427,17 @@ PROC_ERR:
 
                     If LCase(str) <> "dbo" Then
                         ' InStr also matches inside longer names, so a hit is checked against the
-                        ' ';' before it and the ';' or end after it. With list "ann;bob", "bob" is
-                        ' found at 5 after a ';' and 5+3 > 7, so it counts as listed; "nn" is found
-                        ' at 2 after 'a', the next search from 3 finds nothing, so "nn" is added.
+                        ' start or ';' before it and the ';' or end after it. With list "ann;bob",
+                        ' "bob" is found at 5 after a ';' and 5+3 > 7, so it counts as listed; "nn"
+                        ' is found at 2 after 'a', the next search from 3 finds nothing, so "nn" is
+                        ' added, and "an" is found at 1 before 'n', so it is added too.
                         userconfirmed = (InStr(UserList, str) <> 0)
                         If userconfirmed Then
-                            If InStr(UserList, str) > 1 Then
+                            If InStr(UserList, str) > 0 Then
                                 doneconfirm = True
                                 loc = InStr(UserList, str)
                                 Do While doneconfirm
-                                    If Mid$(UserList, loc - 1, 1) = ";" And (loc + Len(str) > Len(UserList) Or Mid$(UserList, loc + Len(str), 1) = ";") Then
+                                    If (loc = 1 OrElse Mid$(UserList, loc - 1, 1) = ";") And (loc + Len(str) > Len(UserList) Or Mid$(UserList, loc + Len(str), 1) = ";") Then
                                         doneconfirm = False
                                     Else
                                         If loc + 1 > Len(UserList) Then
@@ -921,7 +922,7 @@ PROC_ERR:
             If .ConnectionInfoValid Then
                 ChangeAWay = (LCase(UserName) = LCase(.UserName))
                 If ChangeAWay Then
-                    strSQL = "sp_password  @new='" & FixQuotes(NewPassword) & "', @old='" & FixQuotes(.Password) & "'"
+                    strSQL = "sp_password  @new='" & FixQuotes(NewPassword) & "', @old='" & FixQuotes(OldPassword) & "'"
                 Else
                     ChangeAWay = HasAdminRights(SystemId, .UserName, .Password, .ServerIP)
                     strSQL = "sp_password  @new='" & FixQuotes(NewPassword) & "', @loginame='" & FixQuotes(UserName) & "'"
@@ -940,6 +941,7 @@ PROC_ERR:
                         'Jira 451: error handling removed
                     End If
                     Success = True
+                    If LCase(UserName) = LCase(.UserName) Then .Password = NewPassword
                 Else
                     msExtendedErrorString = "Insufficient Rights."
                 End If

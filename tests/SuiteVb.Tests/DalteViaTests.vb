@@ -28,6 +28,9 @@ Public Class DalteViaTests
         Assert.Equal(1, rights.Count)
         rights.Remove(7)
         Assert.Equal(1, rights.Count)
+        ' A system id is a key, not a position: system 2 is now the only entry.
+        rights.Remove(2)
+        Assert.Equal(0, rights.Count)
     End Sub
 
     <Fact>
@@ -113,12 +116,40 @@ Public Class DalteViaTests
             connection.Password = "secret"
             Assert.True(connection.ConnectionInfoValidFLLog())
             If created Then
+                ' The cached port follows the instance, if any.
+                Assert.Equal("10.1.1.5,1435", DataSource(connection))
                 connection.InstanceName = "RECORDER"
                 Assert.Equal("RECORDER", InstanceHelper.GetInstanceName("10.1.1.5,1435"))
+                Assert.True(connection.ConnectionInfoValid())
+                Assert.Equal("10.1.1.5\RECORDER,1435", DataSource(connection))
                 connection.InstanceName = ""
             End If
+            ' A trusted connection to this machine's own address goes to the loopback address.
+            Dim local As New clsMyConnection(True)
+            local.ServerIP = System.Net.Dns.GetHostAddresses(System.Net.Dns.GetHostName())(0).ToString()
+            local.UserName = "admin"
+            Assert.True(local.ConnectionInfoValid())
+            Assert.Equal("127.0.0.1", DataSource(local))
         Finally
             If created Then System.IO.File.Delete(cacheFile)
         End Try
+    End Sub
+
+    Private Shared Function DataSource(ByVal connection As clsMyConnection) As String
+        Return New System.Data.SqlClient.SqlConnectionStringBuilder(connection.BuildSqlCommand(New ADODB.Command).Connection.ConnectionString).DataSource
+    End Function
+
+    <Fact>
+    Public Sub Commands_KeepTheirParameterTypesAndReportFailures()
+        Dim connection As New clsMyConnection
+        Dim command As New ADODB.Command
+        command.CommandText = "SELECT 1"
+        connection.AddParamToCommand(command, "pRate", ADODB.DataTypeEnum.adDouble, ADODB.ParameterDirectionEnum.adParamInput, 0, 0.1234567891)
+        connection.AddParamToCommand(command, "pWhen", ADODB.DataTypeEnum.adDBTimeStamp, ADODB.ParameterDirectionEnum.adParamInput, 0, #12/17/2026 9:30:00 AM#)
+        Dim sqlCommand As System.Data.SqlClient.SqlCommand = connection.BuildSqlCommand(command)
+        Assert.Equal(SqlDbType.Float, sqlCommand.Parameters("pRate").SqlDbType)
+        Assert.Equal(SqlDbType.DateTime, sqlCommand.Parameters("pWhen").SqlDbType)
+        ' A failed scalar query raises rather than returning Nothing as its result.
+        Assert.ThrowsAny(Of Exception)(Function() connection.ExecCommand(command, True))
     End Sub
 End Class
