@@ -54,6 +54,8 @@ namespace Suite.Tests
                 registry.Serialize(file);
                 var loaded = new DeviceRegistry("127.0.0.1");
                 Assert.True(loaded.DeSerialize(file));
+                // The loaded file is no longer held open.
+                new FileStream(file, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Dispose();
                 File.Delete(file);
                 Assert.Equal("uuid:cam-3", loaded.GetCamNumberUDN("3"));
                 Assert.Equal("uuid:cam-2", loaded.GetFriendlyUDN("Yard"));

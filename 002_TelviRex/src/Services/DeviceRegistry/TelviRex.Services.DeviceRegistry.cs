@@ -361,6 +361,8 @@ namespace TelviRex.Services.DeviceRegistry {
             } catch (Exception e) {
                 DebugUtility.WriteLine(e.Message);
                 return false;
+            } finally {
+                reader.Close();
             }
         }
 
