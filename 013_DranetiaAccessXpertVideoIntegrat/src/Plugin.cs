@@ -55,10 +55,10 @@ namespace Dranetia.AccessXpertVideoIntegration.Common
         /// <param name="e">Event Args</param>
         private void CurrentDispatcherUnhandledException(object sender, DispatcherUnhandledExceptionEventArgs e)
         {
-            // Marking the dispatcher exception handled keeps the WPF host running after any
-            // UI-thread exception in the process, not only ones from this plug-in; the error is
-            // only logged.
-            e.Handled = true;
+            // Only an exception raised in this plug-in's code (a Dranetia namespace on its stack)
+            // is marked handled, which keeps the WPF host running; any other UI-thread exception
+            // in the host is only logged here and left to the host.
+            e.Handled = Array.Exists(new System.Diagnostics.StackTrace(e.Exception.InnerException ?? e.Exception).GetFrames() ?? new System.Diagnostics.StackFrame[0], frame => frame.GetMethod()?.DeclaringType?.Namespace?.StartsWith("Dranetia.") == true);
             AppLogger.Info("AccessXpertVideoIntegrationUnhandledException caught :" + e.Exception.Message);
             string strCallStackDetails = e.Exception.StackTrace;
             // When an inner exception exists, only its stack trace is logged and the outer trace
