@@ -433,26 +433,24 @@ PROC_ERR:
                         ' added, and "an" is found at 1 before 'n', so it is added too.
                         userconfirmed = (InStr(UserList, str) <> 0)
                         If userconfirmed Then
-                            If InStr(UserList, str) > 0 Then
-                                doneconfirm = True
-                                loc = InStr(UserList, str)
-                                Do While doneconfirm
-                                    If (loc = 1 OrElse Mid$(UserList, loc - 1, 1) = ";") And (loc + Len(str) > Len(UserList) Or Mid$(UserList, loc + Len(str), 1) = ";") Then
+                            doneconfirm = True
+                            loc = InStr(UserList, str)
+                            Do While doneconfirm
+                                If (loc = 1 OrElse Mid$(UserList, loc - 1, 1) = ";") And (loc + Len(str) > Len(UserList) Or Mid$(UserList, loc + Len(str), 1) = ";") Then
+                                    doneconfirm = False
+                                Else
+                                    If loc + 1 > Len(UserList) Then
                                         doneconfirm = False
+                                        userconfirmed = False
                                     Else
-                                        If loc + 1 > Len(UserList) Then
+                                        loc = InStr(loc + 1, UserList, str)
+                                        If loc = 0 Then
                                             doneconfirm = False
                                             userconfirmed = False
-                                        Else
-                                            loc = InStr(loc + 1, UserList, str)
-                                            If loc = 0 Then
-                                                doneconfirm = False
-                                                userconfirmed = False
-                                            End If
                                         End If
                                     End If
-                                Loop
-                            End If
+                                End If
+                            Loop
                         End If
                         If Not userconfirmed Then
                             'need to see about writing back to the errlog table
